@@ -1,0 +1,244 @@
+Option Strict Off
+Option Explicit On
+Imports Outlook = Microsoft.Office.Interop.Outlook
+Imports Microsoft.VisualBasic.CallType
+
+''' <summary>
+''' Holds one shared Outlook instance in oua, which is created once and reused by every later call
+''' in this module.
+''' </summary>
+Module modErrorHandling
+    Public strErrorMessage As String
+    Private oua As Object
+
+    ''' <summary>
+    ''' strBody is used as given for both the link target and the link text, with no escaping, so it
+    ''' should already be a plain URL. Any error is cleared before returning.
+    ''' </summary>
+    Public Function ShowHTML(ByVal strBody As String)
+        '10
+        '20
+        On Error Resume Next
+        '30
+        Dim str As String = "<html>"
+        '40
+        str = str + "<head>"
+        '50
+        str = str + "<title>Refer to KB article for more reference</title>"
+        '60
+        str = str + "</head>"
+        '70
+        str = str + "<body>"
+        '80
+        str = str + "<font face=""Arial"" size=""2""><b>Refer to this KB article for a possible fix:</b><br>"
+        '90
+        str = str + "<i><a target=""_blank"" href=""" + strBody + """>" & strBody & "</a><i></font>"
+        '100
+        str = str + "</body>"
+        '110
+        str = str + "</html>"
+        '120
+        ShowHTML = str
+        '130
+        Err.Clear()
+    End Function
+    ''' <summary>
+    ''' Builds a plain-text report from the values passed in and shows it in a modal dialog, so the
+    ''' caller waits until the dialog closes. Err is cleared before the report is built, so details
+    ''' of the original error must come in through the parameters.
+    ''' </summary>
+    Public Sub subGlobalErrorHandler(ByVal strErrorDescription As String, ByVal intErrorNumber As Long, ByVal intErrorLine As Integer, ByVal strSubRoutine As String)
+        Const strSource As String = "subGlobalErrorHandler"
+        '10
+        '20
+        On Error GoTo ErrorHandler
+        '30
+        Err.Clear()
+        '40
+        Dim strErrorMessageGlobal As String = "Database Exporter for SharePoint" + fncAppVersion() + vbCrLf
+        '50
+        strErrorMessageGlobal = strErrorMessageGlobal + "At Line: " & intErrorLine & vbCrLf
+        '60
+        strErrorMessageGlobal = strErrorMessageGlobal + "In Function: " + strSubRoutine + vbCrLf
+        '70
+        strErrorMessageGlobal = strErrorMessageGlobal + "Source: " + Err.Source + vbCrLf
+        '80
+        strErrorMessageGlobal = strErrorMessageGlobal + "Exception Number: " & intErrorNumber & vbCrLf
+        '90
+        strErrorMessageGlobal = strErrorMessageGlobal + "Exception Description: " + strErrorDescription + vbCrLf
+        '100
+        strErrorMessageGlobal = strErrorMessageGlobal + "OS:" + My.Computer.Info.OSVersion + " (" + My.Computer.Info.OSPlatform + ")" + vbCrLf + vbCrLf
+
+        '110
+        With frmErrorReport
+            '120
+            .lblBuild.Text = "Build " + CStr(fncAppVersion())
+            '130
+            .txtReport.Text = strErrorMessageGlobal
+            '140
+            .ShowDialog()
+            '150
+        End With
+ExitHere:
+        '160
+        Exit Sub
+' A failure while building or showing the report is cleared and dropped, so it never reaches the
+' caller and never calls this handler again.
+ErrorHandler:
+        '170
+        Err.Clear()
+        '180
+        Resume ExitHere
+    End Sub
+    ''' <summary>
+    ''' Does nothing when no Outlook instance can be obtained. The draft is saved before it is
+    ''' displayed, so it is still kept even if showing it fails.
+    ''' </summary>
+    Public Sub subOpenEmail(ByVal strToSend As String)
+        '10
+        '20
+        On Error Resume Next
+        '30
+        Call subGetOutlook()
+        ' Declared as Object so its members are resolved at run time under Option Strict Off.
+        Dim itmX As Object
+        '40
+        If Not (oua Is Nothing) Then
+            '50
+            itmX = oua.CreateItem(0)
+            '60
+            With itmX
+                '70
+                .To = "error@vendor.example"
+                '80
+                .Subject = "Exception: Database Exporter for SharePoint " + fncAppVersion()
+                '90
+                .Body = strToSend
+                '100
+                On Error Resume Next
+                '110
+                .Save()
+                '120
+                .Display()
+                '130
+                Err.Clear()
+                '140
+            End With
+            '150
+            itmX = Nothing
+            '190
+        End If
+        '200
+        itmX = Nothing
+    End Sub
+    Public Function fncAppVersion() As String
+        fncAppVersion = Application.ProductVersion
+    End Function
+    ''' <summary>
+    ''' Returns "" until subGetOutlook has set oua; this function never starts Outlook itself.
+    ''' </summary>
+    Public Function OutlookVersion() As String
+        OutlookVersion = ""
+        If Not (oua Is Nothing) Then
+            OutlookVersion = oua.Version
+        End If
+    End Function
+    ''' <summary>
+    ''' The order matters. It first attaches to a running Outlook, then tries version-specific
+    ''' ProgIDs from newest to oldest, then the version-independent ProgID, and finally early
+    ''' binding. Each step runs only while oua is still Nothing, and Resume Next turns a failed
+    ''' attempt into a fall-through to the next one. Afterwards it makes sure at least one explorer
+    ''' window exists and is active.
+    ''' </summary>
+    Public Sub subGetOutlook()
+        '10
+        On Error Resume Next
+        '20
+        strErrorMessage = "Attempting to start MS Outlook 2000 or later"
+        '30
+        If oua Is Nothing Then
+            '40
+            oua = GetObject(, "Outlook.Application")
+            '50
+            If oua Is Nothing Then
+                '60
+                oua = CreateObject("Outlook.Application.16")
+                '70
+                If oua Is Nothing Then
+                    '80
+                    oua = CreateObject("Outlook.Application.15")
+                    '90
+                    If oua Is Nothing Then
+                        '100
+                        oua = CreateObject("Outlook.Application.14")
+                        '110
+                        If oua Is Nothing Then
+                            '120
+                            oua = CreateObject("Outlook.Application.12")
+                            '130
+                            If oua Is Nothing Then
+                                '140
+                                oua = CreateObject("Outlook.Application.11")
+                                '150
+                                If oua Is Nothing Then
+                                    '160
+                                    oua = CreateObject("Outlook.Application.10")
+                                    '170
+                                    If oua Is Nothing Then
+                                        '180
+                                        oua = CreateObject("Outlook.Application.9")
+                                        '190
+                                        If oua Is Nothing Then
+                                            '200
+                                            oua = CreateObject("Outlook.Application")
+                                            '210
+                                            If oua Is Nothing Then
+                                                '220
+                                            End If
+                                            '230
+                                        End If
+                                        '240
+                                    End If
+                                    '250
+                                End If
+                                '260
+                            End If
+                            '270
+                        End If
+                        '280
+                    End If
+                    '290
+                End If
+                '300
+            End If
+            '310
+        End If
+        '320
+        If oua Is Nothing Then
+            '330
+            On Error Resume Next
+            '340
+            oua = New Outlook.Application
+            '350
+        End If
+        '360
+        If Not (oua Is Nothing) Then
+
+            '370
+            If oua.ActiveExplorer Is Nothing Then
+                '380
+                If oua.Explorers.Count = 0 Then
+                    '390
+                    oua.Explorers.Add(oua.GetNamespace("MAPI").GetDefaultFolder(6))
+                    '400
+                End If
+                '410
+                oua.Explorers.Item(1).Activate()
+                '420
+            End If
+            '430
+            Err.Clear()
+            '440
+        End If
+    End Sub
+End Module
