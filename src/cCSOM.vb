@@ -91,20 +91,19 @@ L3:
     End Function
 
     ''' <summary>
-    ''' Builds context only when none exists or AuthenticationMode differs from the last build;
+    ''' Builds context only when none exists, AuthenticationMode differs from the last build, or
+    ''' blnReadCredential is False (a retry with the credentials just entered, or a re-pointed URL);
     ''' otherwise it returns True without contacting the server. The Office 365 branch is also taken
     ''' whenever the URL test says so, whatever the mode. With that branch and a blank UserName,
     ''' context is left as it was. Errors inside the branches do not reach the global handler: the
     ''' error and its line go back through errObject and strLineNumber, and the result is False.
-    ''' PreviousAuthenticationMode is recorded before the attempt, so with an unchanged mode a later
-    ''' call rebuilds only while context is Nothing.
     ''' </summary>
     Private Function AuthenticateCredential(Optional ByVal SiteURL As String = "", Optional ByVal blnReadCredential As Boolean = True, Optional ByRef errObject As ErrObject = Nothing, Optional ByRef strLineNumber As Integer = 0) As Boolean
 10:     On Error GoTo L1
 20:     Dim strURL As String = ""
 30:     Dim blnProceed As Boolean = True
 40:     mAccessToken.blnTriedAccessToken = False
-50:     If context Is Nothing Or AuthenticationMode <> PreviousAuthenticationMode Then
+50:     If context Is Nothing Or AuthenticationMode <> PreviousAuthenticationMode Or blnReadCredential = False Then
 60:         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 70:         If SiteURL = "" Then
 80:             strURL = Url
@@ -408,6 +407,86 @@ L0:
 330:    Exit Sub
 L0:
 340:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "SharePointObject.LoadListsToDictionary")
+    End Sub
+
+    ''' <summary>
+    ''' Loads the web, its sub-webs and its lists in one request, with the retry loop of
+    ''' GetListFields. With blnAddParentSite the web itself goes first into dicSubSites, keyed by its
+    ''' URL without the end slash, so the caller can make it the root node. webGUID gets the web's
+    ''' braced Id. False when ExecuteActionAgain gives up (cancel, no network).
+    ''' </summary>
+    Public Function GetWebSite(ByRef dicSubSites As Dictionary(Of String, cField), ByRef dicLists As Dictionary(Of String, cField), Optional ByVal blnAddParentSite As Boolean = True, Optional ByRef webGUID As String = "", Optional ByVal intListType As Integer = 0) As Boolean
+10:     On Error GoTo L6
+20:     Dim blnSavedCredential As Boolean = False
+        While True
+            Err.Clear()
+            On Error Resume Next
+30:         web = context.Web
+40:         context.Load(web)
+50:         context.Load(web.Webs)
+60:         context.Load(web.Lists, Function(objLists) objLists.Include(Function(objList) objList.Title, Function(objList) objList.Id, Function(objList) objList.BaseTemplate, Function(objList) objList.BaseType, Function(objList) objList.ItemCount, Function(objList) objList.DefaultViewUrl))
+70:         context.ExecuteQuery()
+80:         If Err.Number = 0 Then
+90:             On Error GoTo L6
+100:            blnValidContext = True
+110:            If blnSavedCredential = True Then
+120:                SaveCredential(Url)
+                End If
+140:            If blnAddParentSite Then
+150:                Dim oField As cField = New cField
+160:                oField.sName = web.Title
+170:                oField.sURL = fncClearEndSlash(Url)
+180:                dicSubSites.Add(oField.sURL, oField)
+                End If
+200:            LoadSubSitesToDictionary(web.Webs, dicSubSites)
+210:            LoadListsToDictionary(web.Lists, dicLists, intListType)
+220:            webGUID = web.Id.ToString("B")
+230:            Return True
+            Else
+250:            Dim errDesc As String = Err.Description & " (GetWebSite = " & Erl() & ") "
+260:            Dim csomErrType As mSharePoint.CSOMErrorType = mSharePoint.GetErrorType(Err)
+270:            blnValidContext = False
+280:            If ExecuteActionAgain(csomErrType, errDesc, blnSavedCredential) = True Then
+290:                blnSavedCredential = True
+300:                Err.Clear()
+310:                AuthenticateCredential(, False)
+                Else
+330:                Return False
+                End If
+            End If
+        End While
+        Exit Function
+L6:
+360:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "cCSOM.GetWebSite")
+    End Function
+
+    ''' <summary>
+    ''' The web's lists, loaded in one request. blnSuccess is False when the request fails.
+    ''' FilterListName is not used.
+    ''' </summary>
+    Public Function GetListCollection(ByRef blnSuccess As Boolean, Optional ByVal FilterListName As String = "") As ListCollection
+10:     On Error Resume Next
+20:     web = context.Web
+30:     context.Load(web.Lists)
+40:     context.ExecuteQuery()
+50:     blnSuccess = (Err.Number = 0)
+60:     Err.Clear()
+70:     Return web.Lists
+    End Function
+
+    ''' <summary>
+    ''' Re-points this object at another site: a different URL rebuilds the context with the
+    ''' credentials in use, so lists and fields are read from that site.
+    ''' </summary>
+    Public Sub SetSiteURL(ByVal strSPSiteURL As String)
+10:     On Error GoTo L0
+20:     strSPSiteURL = GetValidServerURL(strSPSiteURL)
+30:     If strSPSiteURL = "" Or strSPSiteURL = Url Then Exit Sub
+40:     Url = strSPSiteURL
+50:     AuthenticateCredential(, False)
+60:     Exit Sub
+L0:
+70:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "cCSOM.SetSiteURL")
     End Sub
 
     ''' <summary>

@@ -64,6 +64,7 @@ L0:
         On Error GoTo L0
 
         If blnAuthenticated Then
+            objCSOM.SetSiteURL(ServerPath)
             Return objCSOM.GetWebSite(dicSubSites, dicLists, blnAddParentSite, webGUID, intListType)
         End If
 
@@ -169,6 +170,7 @@ L0:
                 strListName = ListName
             End If
 
+            objCSOM.SetSiteURL(ServerPath)
             objCollFields = objCSOM.GetListFields(strListName, blnProceed)
 
             If objCollFields IsNot Nothing Then
@@ -286,6 +288,7 @@ L0:
                 ListID = ListName
             End If
 
+            objCSOM.SetSiteURL(ServerPath)
             objListItems = objCSOM.GetListItems2(ListID, ViewFields, strQueryXML, blnProceed, blnFurtherQueryAction, blnSkipMaxIDCheck)
         End If
 

@@ -98,12 +98,40 @@ l_ErrorHandler:
 100:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl, "fMain.cmdLoad_Click")
     End Sub
 
+    ''' <summary>
+    ''' Removes the selected favourite from the list and every registry line with its site, list
+    ''' and id (compared as the list shows them), then selects the first one left.
+    ''' </summary>
     Private Sub cmdRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
 10:     On Error GoTo l_ErrorHandler
 l_Process:
 
+        Dim l_lstitm As ListViewItem
+        Dim l_str
+        Dim l_astrList
+        Dim l_strValue As String = ""
+20:     If lvLists.SelectedItems.Count = 0 Then Exit Sub
+30:     l_lstitm = lvLists.SelectedItems.Item(0)
+
+40:     For Each l_str In Split(ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", ""), vbCrLf)
+50:         If l_str <> "" Then
+60:             l_astrList = Split(CStr(l_str), ";")
+70:             If Not (LCase(CStr(l_astrList(0))) = l_lstitm.SubItems(1).Text And LCase(CStr(l_astrList(1))) = l_lstitm.Text And CStr(l_astrList(2)) = CStr(l_lstitm.Tag)) Then
+80:                 l_strValue = l_strValue & IIf(l_strValue = "", "", vbCrLf) & l_str
+                End If
+            End If
+        Next
+82:     WriteToRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", l_strValue)
+
+84:     lvLists.Items.Remove(l_lstitm)
+86:     If lvLists.Items.Count > 0 Then
+87:         lvLists.Items.Item(0).Selected = True
+        Else
+88:         cmdLoad.Enabled = False
+        End If
+
 90:     Exit Sub
 l_ErrorHandler:
-100:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl, "fMain.cmdLoad_Click")
+100:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl, "fMain.cmdRemove_Click")
     End Sub
 End Class

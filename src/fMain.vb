@@ -174,6 +174,7 @@ ErrHandler:
                 'Now navigate to the specific list!
 480:            If strListName <> "" Then
 490:                sb.Items("List").Text = strListName
+                    strSiteURL = strNewURL
 
 500:                If LoadSPList("list") Then
 510:                    strSiteURL = objSharePointList.ServerPath
@@ -636,12 +637,13 @@ Errorhandler:
         End If
 
 200:    If blnAvailable = True Then
-210:        lngCount = UBound(varData)
+210:        lngCount = 0
 220:        strValue = ""
 
 230:        For Each vVar In varData
 240:            If vVar <> "" Then
 250:                If lngCount < 19 Then
+                        lngCount += 1
 260:                    If strValue = "" Then
 270:                        strValue = LCase(CType(vVar, String))
 280:
@@ -2005,13 +2007,13 @@ Errorhandler:
     ''' </summary>
     Private Sub lblFPS_CheckedChanged(sender As Object, e As EventArgs) Handles lblFPS.CheckedChanged
 10:     On Error GoTo Errorhandler
-20:
+20:     intChosendFields = 0
 30:     If fps.ActiveSheet.NonEmptyRowCount > 0 Then
             Dim C As Long
 
 40:         For C = 0 To fps.ActiveSheet.NonEmptyRowCount - 1
                 fps.ActiveSheet.SetText(C, 3, CStr(lblFPS.Checked))
-60:
+60:             UpdateCheckStatus(C)
             Next
 70:
         End If

@@ -17,6 +17,10 @@ Public Module mDBCode
     ''' </summary>
     Public blnCancelProcessing As Boolean
     ''' <summary>
+    ''' Full path of the Access file of the current export; set by CheckDBTableExistant.
+    ''' </summary>
+    Public strFullAccessFilePath As String = ""
+    ''' <summary>
     ''' Identity or Counter column added to every table; it contains a space, so it is always
     ''' bracketed.
     ''' </summary>
@@ -118,6 +122,7 @@ Public Module mDBCode
 
 180:    Return fncUpdateDataInDBTable
 L0:
+190:    fncUpdateDataInDBTable = False
 200:    da.Dispose()
 210:    subGlobalErrorHandler(Err.Description, Err.Number, Erl, "DB.fncUpdateDataInDBTable")
     End Function

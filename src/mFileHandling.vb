@@ -250,6 +250,15 @@ L0:
 100:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "Outlook.IsCurrentAppRunningIn64Bit")
    End Function
    '
+   ' "64-bit" or "32-bit", as the program runs now (shown in the title and About).
+   Public Function GetBitness() As String
+      If IsCurrentAppRunningIn64Bit() Then
+         Return "64-bit"
+      Else
+         Return "32-bit"
+      End If
+   End Function
+   '
    'Returns the extension name from the file name without the dot.
    'E.g. from source\list.xml it shall return xml
    Public Function GetExtensionNameWithoutDotFromFileName(strFileName As String) As String

@@ -12,6 +12,9 @@ Friend Module mGenericFunctions
    Public Const strCalculatedTAG As String = "CALCULATED"
    Public Const strCompositeTAG As String = "COMPOSITE"
 
+   ' The main window's layout, read at start (ApplicationEvents) and saved when fMain closes.
+   Public objUISettings As cUISettings
+
    ''' <summary>
    ''' Removes only one trailing / or \, so "a//" gives "a/".
    ''' </summary>
@@ -36,7 +39,12 @@ Friend Module mGenericFunctions
    Public Sub subExecute(strURL As String)
       On Error Resume Next
 
-      Process.Start(strURL)
+      ' Mono's shell execute opens no document or URL on Linux: there the system's opener does it.
+      If Environment.OSVersion.Platform = PlatformID.Unix Then
+         Process.Start("xdg-open", """" & strURL & """")
+      Else
+         Process.Start(strURL)
+      End If
 
       ' Any failure to start, whatever the file type, leads to the PDF reader prompt.
       If Err.Number <> 0 Then
@@ -91,6 +99,68 @@ L0:
 80:      Err.Clear()
 90:      fncGetFolderPath = Left(strFilePath, pos)
    End Function
+   '
+   ''' <summary>
+   ''' Opens the manual (HELP_MANUAL_FILE), which ships in the program's folder.
+   ''' </summary>
+   Public Sub OpenHelpPDFFile()
+10:      On Error GoTo L0
+20:      subExecute(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetExecutingAssembly().Location), HELP_MANUAL_FILE))
+30:      Exit Sub
+L0:
+40:      subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileModule.OpenHelpPDFFile")
+   End Sub
+   '
+   Public Sub ShowAbout()
+10:      On Error GoTo L0
+20:      MsgBox("PeldeNor Database Exporter for SharePoint" & vbCrLf & "Version " & fncAppVersion() & " (" & GetBitness() & ")", MsgBoxStyle.Information, "About Database Exporter for SharePoint")
+30:      Exit Sub
+L0:
+40:      subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileModule.ShowAbout")
+   End Sub
+   '
+   ''' <summary>
+   ''' Nothing, DBNull or "" give objDefault; any other value comes back converted to intType,
+   ''' e.g. fNZ("True", VariantType.Boolean, False) gives True.
+   ''' </summary>
+   Public Function fNZ(objValue As Object, intType As VariantType, objDefault As Object) As Object
+10:      On Error GoTo L0
+20:      If objValue Is Nothing OrElse IsDBNull(objValue) OrElse (TypeOf objValue Is String AndAlso objValue = "") Then Return objDefault
+30:      Select Case intType
+            Case VariantType.Boolean
+40:            Return CBool(objValue)
+            Case VariantType.Short
+50:            Return CShort(objValue)
+            Case VariantType.Integer
+60:            Return CInt(objValue)
+            Case VariantType.Long
+70:            Return CLng(objValue)
+            Case VariantType.Single
+80:            Return CSng(objValue)
+            Case VariantType.Double
+90:            Return CDbl(objValue)
+            Case VariantType.Decimal, VariantType.Currency
+100:           Return CDec(objValue)
+            Case VariantType.Date
+110:           Return CDate(objValue)
+            Case VariantType.String
+120:           Return CStr(objValue)
+130:     End Select
+140:     Return objValue
+L0:
+150:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileModule.fNZ")
+   End Function
+   '
+   ''' <summary>
+   ''' Closes every open form (the main window saves its layout as it closes) and ends the program.
+   ''' </summary>
+   Public Sub subEnd()
+10:      On Error Resume Next
+20:      For intForm As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+30:         Application.OpenForms(intForm).Close()
+40:      Next
+50:      End
+   End Sub
    '
    Public Sub ShowPopUpMenuButton(mnu As ContextMenuStrip, btn As Button)
 

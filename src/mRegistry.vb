@@ -6,6 +6,9 @@ Imports Microsoft.Win32
 ''' </summary>
 Module mRegistry
 
+    ' Site URL / list name of the list whose chosen fields fMain last wrote (WriteFieldsToRegistry).
+    Public strFullRegistryPath As String
+
     ''' <summary>
     ''' An empty strSection writes to the root key itself. Write failures are silently ignored.
     ''' </summary>

@@ -32,6 +32,13 @@ Public Module mSharePoint
     Public blnNotEnoughCredential As Boolean = False
     Public strActualInnerListName As String = ""
     Public intListType As enCreateListType = 0
+    Public blnDisconnectedNetworkMessageDisplayed As Boolean = False
+    ''' <summary>
+    ''' The main window's connections: objSharePointNavigation builds the tree, objSharePointList
+    ''' reads the chosen list.
+    ''' </summary>
+    Public objSharePointNavigation As cSharePointConnection
+    Public objSharePointList As cSharePointConnection
     Public Const CASE_ID_CID As String = "**X**"
 
 
@@ -995,6 +1002,84 @@ L0:
         End Function
 
     End Class
+
+    ''' <summary>
+    ''' Fills UserName, Password, Domain and both modes from what SaveCredential kept for the root
+    ''' site of strURL. A site with nothing kept gives blank values, DefaultCredentials and the last
+    ''' chosen mode as it was.
+    ''' </summary>
+    Public Sub ReadCredential(ByVal strURL As String)
+10:     On Error GoTo L0
+20:     Dim strSection As String = EncodeFolderPath(GetRootSiteURL(strURL))
+30:     UserName = ReadSettingFromRegistry(strSection, "UserName")
+40:     Password = ReadSettingFromRegistry(strSection, "Password")
+50:     If Password <> "" Then Password = System.Text.Encoding.UTF8.GetString(Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(Password), Nothing, Cryptography.DataProtectionScope.CurrentUser))
+60:     Domain = ReadSettingFromRegistry(strSection, "Domain")
+70:     AuthenticationMode = CInt(ReadSettingFromRegistry(strSection, "AuthenticationMode", CStr(SPAuthenticationMode.DefaultCredentials)))
+80:     LastChosenAuthenticationMode = CInt(ReadSettingFromRegistry(strSection, "LastChosenAuthenticationMode", CStr(LastChosenAuthenticationMode)))
+90:     Exit Sub
+L0:
+100:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "mSharePoint.ReadCredential")
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the sign-in globals for the root site of strURL; the password only as ProtectedData
+    ''' of the current user (Base64).
+    ''' </summary>
+    Public Sub SaveCredential(ByVal strURL As String)
+10:     On Error GoTo L0
+20:     Dim strSection As String = EncodeFolderPath(GetRootSiteURL(strURL))
+30:     Dim strPassword As String = ""
+40:     If Password <> "" Then strPassword = Convert.ToBase64String(Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(Password), Nothing, Cryptography.DataProtectionScope.CurrentUser))
+50:     WriteSettingToRegistry(strSection, "UserName", UserName)
+60:     WriteSettingToRegistry(strSection, "Password", strPassword)
+70:     WriteSettingToRegistry(strSection, "Domain", Domain)
+80:     WriteSettingToRegistry(strSection, "AuthenticationMode", CStr(CInt(AuthenticationMode)))
+90:     WriteSettingToRegistry(strSection, "LastChosenAuthenticationMode", CStr(LastChosenAuthenticationMode))
+100:    Exit Sub
+L0:
+110:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "mSharePoint.SaveCredential")
+    End Sub
+
+    Public Function IsOffice365Site(ByVal strURL As String) As Boolean
+        On Error Resume Next
+        Return LCase(New Uri(strURL).Host).EndsWith(".sharepoint.com")
+    End Function
+
+    ''' <summary>
+    ''' Image key of ilTree (fMain) for a list of the given template number.
+    ''' </summary>
+    Public Function GetSharePointListTypeIcon(ByVal ListType As Integer) As String
+        Select Case ListType
+            Case enSharePointListType.Tasks
+                Return "task"
+            Case enSharePointListType.Events
+                Return "event"
+            Case enSharePointListType.Contacts
+                Return "contact"
+            Case enSharePointListType.Announcements
+                Return "announcement"
+            Case enSharePointListType.Links
+                Return "link"
+            Case enSharePointListType.Survey
+                Return "survey"
+            Case enSharePointListType.DiscussionBoard
+                Return "discussion"
+            Case enSharePointListType.IssueTracking
+                Return "issue"
+            Case enSharePointListType.GanttTasks
+                Return "gantt"
+            Case Else
+                Return "list"
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Selects every item (IDs start at 1); GetListItems2 wraps it in &lt;Query&gt;.
+    ''' </summary>
+    Public Function GetAllItemQueryCAML() As String
+        Return "<Where><Gt><FieldRef Name='ID' /><Value Type='Counter'>0</Value></Gt></Where>"
+    End Function
 
     Public Enum SPNoteFieldType
         Plain = 0
