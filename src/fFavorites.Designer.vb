@@ -77,7 +77,6 @@ Partial Class fFavorites
         Me.cmdRemove.Text = "Remove"
         Me.cmdRemove.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
         Me.cmdRemove.UseVisualStyleBackColor = True
-        Me.cmdRemove.Visible = False
         '
         'lblchoose
         '

@@ -25,7 +25,7 @@ ErrorHandler:
     Private Sub cmdCancel_Click(sender As System.Object, e As System.EventArgs) Handles cmdCancel.Click
 10:     On Error GoTo ErrorHandler
 
-20:     Me.DialogResult = Windows.Forms.DialogResult.None
+20:     Me.DialogResult = Windows.Forms.DialogResult.Cancel
 30:     Me.Hide()
 
 40:     Exit Sub

@@ -22,12 +22,12 @@ ErrorHandler:
 End Sub
 
     ''' <summary>
-    ''' Errors from Process.Start, such as an empty or unopenable KB_URL, are swallowed and cleared,
+    ''' Errors from ExecuteShell, such as an empty or unopenable KB_URL, are swallowed and cleared,
     ''' so the Open KB button never raises one.
     ''' </summary>
     Private Sub openKBArticleInBrowser(strKBURL As String)
 1:       On Error Resume Next
-2:           Process.Start(strKBURL)
+2:           ExecuteShell(strKBURL)
 3:       Err.Clear()
     End Sub
 

@@ -14,12 +14,12 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Cancel sets None and keeps ChosenTable, so callers must test for OK, not an empty name.
+    ''' Cancel keeps ChosenTable, so callers must test for OK, not an empty name.
     ''' </summary>
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
 10:     On Error GoTo L0
 
-20:     DialogResult = DialogResult.None
+20:     DialogResult = DialogResult.Cancel
 30:     Me.Hide()
 
 40:     Exit Sub

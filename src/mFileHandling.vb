@@ -55,7 +55,12 @@ L0:
    Public Sub ExecuteShell(strFileorURL As String)
 
 10:      On Error Resume Next
+         ' As in subExecute: on Linux the system's opener opens the file or URL.
+         If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & strFileorURL & """")
+         Else
 20:      Process.Start(strFileorURL)
+         End If
 
 30:      Err.Clear()
    End Sub

@@ -1005,8 +1005,9 @@ L0:
 
     ''' <summary>
     ''' Fills UserName, Password, Domain and both modes from what SaveCredential kept for the root
-    ''' site of strURL. A site with nothing kept gives blank values, DefaultCredentials and the last
-    ''' chosen mode as it was.
+    ''' site of strURL. A site with nothing kept gives blank values, Forms (a blank login sends no
+    ''' credentials, so the site refuses it and the login dialog opens; default Windows credentials
+    ''' are tried only once chosen there) and the last chosen mode as it was.
     ''' </summary>
     Public Sub ReadCredential(ByVal strURL As String)
 10:     On Error GoTo L0
@@ -1015,7 +1016,7 @@ L0:
 40:     Password = ReadSettingFromRegistry(strSection, "Password")
 50:     If Password <> "" Then Password = System.Text.Encoding.UTF8.GetString(Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(Password), Nothing, Cryptography.DataProtectionScope.CurrentUser))
 60:     Domain = ReadSettingFromRegistry(strSection, "Domain")
-70:     AuthenticationMode = CInt(ReadSettingFromRegistry(strSection, "AuthenticationMode", CStr(SPAuthenticationMode.DefaultCredentials)))
+70:     AuthenticationMode = CInt(ReadSettingFromRegistry(strSection, "AuthenticationMode", CStr(SPAuthenticationMode.Forms)))
 80:     LastChosenAuthenticationMode = CInt(ReadSettingFromRegistry(strSection, "LastChosenAuthenticationMode", CStr(LastChosenAuthenticationMode)))
 90:     Exit Sub
 L0:

@@ -132,7 +132,8 @@ Namespace Microsoft.SharePoint.Client
             Dim objRequest As HttpWebRequest = CType(WebRequest.Create(Url.TrimEnd("/"c) & "/_vti_bin/client.svc/ProcessQuery"), HttpWebRequest)
             objRequest.Method = "POST"
             objRequest.ContentType = "text/xml; charset=utf-8"
-            ' Every sign-in with a user name travels as Basic; default credentials carry none.
+            ' Every sign-in with a user name travels as Basic; default credentials send the machine's
+            ' logged-on user as "Negotiate <base64 user name>", standing for integrated Windows sign-in.
             Dim strUser As String = ""
             Dim strPassword As String = ""
             Dim objNetworkCredential As NetworkCredential = TryCast(Credentials, NetworkCredential)
@@ -144,6 +145,7 @@ Namespace Microsoft.SharePoint.Client
                 strPassword = objNetworkCredential.Password
             End If
             If strUser <> "" Then objRequest.Headers("Authorization") = "Basic " & Convert.ToBase64String(Encoding.UTF8.GetBytes(strUser & ":" & strPassword))
+            If strUser = "" AndAlso Credentials Is CredentialCache.DefaultCredentials Then objRequest.Headers("Authorization") = "Negotiate " & Convert.ToBase64String(Encoding.UTF8.GetBytes(Environment.UserName))
             RaiseEvent ExecutingWebRequest(Me, New WebRequestEventArgs(New WebRequestExecutor With {.RequestHeaders = objRequest.Headers}))
             Dim bytBody As Byte() = Encoding.UTF8.GetBytes(xRequest.ToString())
             Dim xResponse As XElement

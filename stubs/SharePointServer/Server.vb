@@ -5,7 +5,8 @@
 '   POST <prefix>_token  form field login=<login> (a password field is ignored: Microsoft 365 mode asks none)
 '        -> 200 text/plain token to send as "Authorization: Bearer <token>", 401 for an unknown login.
 '   POST <web url>/_vti_bin/client.svc/ProcessQuery  (request/answer format: see stubs/Microsoft.SharePoint.Client)
-'        needs "Authorization: Basic user:password" (a "domain\" part is ignored) or "Bearer <issued token>",
+'        needs "Authorization: Basic user:password" (a "domain\" part is ignored), "Bearer <issued token>" or
+'        "Negotiate <base64 machine user>" (integrated Windows sign-in: taken as the user marked Windows="TRUE"),
 '        else 401 with WWW-Authenticate: Basic realm="SharePoint". The web is the longest matching web URL.
 Imports System.Globalization
 Imports System.IO
@@ -133,6 +134,8 @@ Module mSharePointServer
         If strHeader Is Nothing Then Return Nothing
         If strHeader.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) Then
             dicTokens.TryGetValue(strHeader.Substring(7).Trim(), xUser)
+        ElseIf strHeader.StartsWith("Negotiate ", StringComparison.OrdinalIgnoreCase) Then
+            xUser = xSite.Elements("User").FirstOrDefault(Function(u) IsTrue(u.@Windows))
         ElseIf strHeader.StartsWith("Basic ", StringComparison.OrdinalIgnoreCase) Then
             Dim strPair As String = Encoding.UTF8.GetString(Convert.FromBase64String(strHeader.Substring(6).Trim()))
             Dim intColon As Integer = strPair.IndexOf(":"c)

@@ -13,9 +13,11 @@ Public Module TestHost
     Public ReadOnly SiteUrl As String = "http://localhost:" & Port & "/sites/demo"
     Public ReadOnly ScratchFolder As String = Path.Combine(Path.GetTempPath(), "dbes-tests-" & Process.GetCurrentProcess().Id)
 
+    ''' <summary>Each line is a file or URL the program asked the system's opener to open.</summary>
+    Public ReadOnly OpenedListFile As String = Path.Combine(ScratchFolder, "opened.txt")
+
     Private objUiThread As Thread
     Private objMarshal As Control
-    Private objServer As Process
     Private ReadOnly objLock As New Object
 
     ''' <summary>Starts the UI thread and the server once.</summary>
@@ -27,6 +29,11 @@ Public Module TestHost
             Environment.SetEnvironmentVariable("SP_TOKEN_SERVICE_URL", "http://localhost:" & Port & "/_token")
             Environment.SetEnvironmentVariable("OLEDB_SERVERS_ROOT", Path.Combine(ScratchFolder, "servers"))
             Environment.SetEnvironmentVariable("OUTLOOK_DRAFTS_DIR", Path.Combine(ScratchFolder, "drafts"))
+            ' The system's opener is replaced by one that only notes what it was asked to open.
+            Directory.CreateDirectory(Path.Combine(ScratchFolder, "bin"))
+            File.WriteAllText(Path.Combine(ScratchFolder, "bin", "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & OpenedListFile & """" & vbLf)
+            Process.Start("chmod", "+x """ & Path.Combine(ScratchFolder, "bin", "xdg-open") & """").WaitForExit()
+            Environment.SetEnvironmentVariable("PATH", Path.Combine(ScratchFolder, "bin") & ":" & Environment.GetEnvironmentVariable("PATH"))
             StartServer()
             Dim objReady As New ManualResetEvent(False)
             objUiThread = New Thread(Sub()
@@ -43,15 +50,14 @@ Public Module TestHost
         End SyncLock
     End Sub
 
+    ''' <summary>Runs the server stand-in inside the test process, so that it ends with the run.</summary>
     Private Sub StartServer()
         Dim strRoot = RepositoryRoot()
         Dim strExe = Path.Combine(strRoot, "stubs", "SharePointServer", "bin", "Debug", "net48", "SharePointServer.exe")
         Dim strSite = Path.Combine(strRoot, "stubs", "SharePointServer", "SampleSite.xml")
-        objServer = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & strSite & """ http://localhost:" & Port & "/") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        objServer.BeginOutputReadLine()
-        objServer.BeginErrorReadLine()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not objServer.HasExited Then objServer.Kill()
+        Dim objServer As New Thread(Sub() Reflection.Assembly.LoadFrom(strExe).EntryPoint.Invoke(Nothing, {New String() {strSite, "http://localhost:" & Port & "/"}}))
+        objServer.IsBackground = True
+        objServer.Start()
         For intTry = 1 To 100
             Try
                 Using objClient As New Net.Sockets.TcpClient("localhost", Port)
