@@ -110,6 +110,8 @@ Public Module TestHost
     ''' <summary>Clears everything the program keeps in the registry.</summary>
     Public Sub ResetRegistry()
         Registry.CurrentUser.DeleteSubKeyTree("Software\PeldeNor\DBES", False)
+        ' Mono keeps keys whose names hold "/" (the per-site ones) in a cache after the delete.
+        GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing).Clear()
     End Sub
 
     ''' <summary>Lets the UI thread handle pending messages while a test waits for a form.</summary>
@@ -161,8 +163,9 @@ Friend Class DialogAnswerer
                                           Dim objAnswer = answers.FirstOrDefault(Function(a) strText.Contains(a.Text))
                                           If objAnswer Is Nothing Then
                                               lstUnexpected.Add(strText)
-                                              objForm.DialogResult = DialogResult.Cancel
-                                              objForm.Close()
+                                              ' As the user pressing Esc: the dialog's own Cancel runs.
+                                              If objForm.CancelButton IsNot Nothing Then objForm.CancelButton.PerformClick()
+                                              If objForm.Visible Then objForm.DialogResult = DialogResult.Cancel
                                           Else
                                               objAnswer.Times += 1
                                               objAnswer.Seen.Add(strText)
