@@ -42,6 +42,8 @@ L0:
     ''' <summary>
     ''' Rebuilds the list from a grid array in the ToArray column layout. Only rows with a non-empty
     ''' name and a non-zero include flag are kept, and the first included row for a name wins.
+    ''' A field of objAllSharePointFields keeps its own type: the grid's type name (e.g. Integer)
+    ''' may not map back to it.
     ''' </summary>
     Public Sub FromArray(ByVal varArray As Object, ByVal objAllSharePointFields As cSharePointFields)
 
@@ -77,6 +79,7 @@ L0:
                             .Name = strFieldInternalName
                             .Caption = varArray(i, 0)
                             .FieldType = GetEquivalentSharePointDataType(varArray(i, 1))
+                            If objAllSharePointFields.dicList.ContainsKey(strFieldInternalName) Then .FieldType = objAllSharePointFields.dicList(strFieldInternalName).FieldType
                             .IsSelected = blnInclude
                             If Not dicList.ContainsKey(strFieldInternalName) Then dicList.Add(strFieldInternalName, objField)
                         End If

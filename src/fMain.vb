@@ -834,6 +834,10 @@ Errorhandler:
 
 140:    SortCol(1)
 150:    Call LockCells(0, 1, 0, fps.ActiveSheet.RowCount - 1, True)
+        ' Rows ticked from the saved record get the ticked colour; UpdateStatus recounts below.
+160:    For C = 0 To fps.ActiveSheet.RowCount - 1
+170:        Call UpdateCheckStatus(C)
+180:    Next
 
 1150:   Call UpdateStatus()
 1160:   With fps.ActiveSheet
@@ -1529,6 +1533,8 @@ Errorhandler:
 400:        menuHelp.Enabled = True
 410:        txtURL.Enabled = True
 420:
+        Else
+425:        fFavorites.Dispose()
         End If
 
 430:    Exit Sub
@@ -1892,6 +1898,7 @@ Errorhandler:
 310:        Call saveListToFavorites(strSiteURL, strListName, strListGUID)
 
 320:        lblWarning.Text = "OLAP Configuration Saved!"
+325:        lblWarning.Visible = True
 330:
         End If
 

@@ -14,6 +14,8 @@ Public Class frmErrorKBDialog
 20:
 30:
 40:      wwwKB.DocumentText = ShowHTML(strBody)
+         ' Mono's WebBrowser has no HTML engine on Linux and shows nothing: the link goes under the message.
+45:      If Environment.OSVersion.Platform = PlatformID.Unix Then txtSuggestion.AppendText(vbCrLf & vbCrLf & "Refer to this KB article for a possible fix:" & vbCrLf & strBody)
 50:      On Error Resume Next
 60:      Exit Sub
 

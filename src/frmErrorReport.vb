@@ -19,9 +19,9 @@ Public Class frmErrorReport
     End Sub
 
     Private Sub cmdViewReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdViewReport.Click
-        ' At 225 the report group box, which starts at y 195, is cut off; 450 shows it. Any height
-        ' other than 225 switches to 225.
-        If Me.Height = 225 Then
+        ' At 225 the report group box, which starts at y 195, is cut off; 450 shows it. The first
+        ' height (the designer's, which Mono's frame makes other than 225) switches to 450.
+        If Me.Height < 450 Then
             Me.Height = 450
         Else
             Me.Height = 225

@@ -39,7 +39,7 @@ L0:
     Private Function GetDBInfoFromForm() As tDBChoice
 10:     On Error GoTo L0
 
-        Dim objDBInfo As tDBChoice
+        Dim objDBInfo As New tDBChoice
 
 20:     objDBInfo.SDO_DB_Choice = tcTarget.SelectedIndex
 30:     Select Case objDBInfo.SDO_DB_Choice

@@ -321,9 +321,13 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
+        ' Mono's grid does not repaint a cell whose style changes: invalidate it here.
         Public WriteOnly Property BackColor As Color
             Set(value As Color)
-                lstCells.ForEach(Sub(objCell) objCell.Style.BackColor = value)
+                lstCells.ForEach(Sub(objCell)
+                                     objCell.Style.BackColor = value
+                                     objCell.DataGridView.InvalidateCell(objCell)
+                                 End Sub)
             End Set
         End Property
     End Class

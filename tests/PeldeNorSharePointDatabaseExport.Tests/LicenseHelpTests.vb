@@ -1,0 +1,113 @@
+''' <summary>J13 licence dialog, J14 help menu, J15 error report, J16 KB dialog.</summary>
+Public Class LicenseHelpTests
+
+    ''' <summary>The files and URLs handed to the system's opener since intFrom lines, once count have come.</summary>
+    Private Shared Function Opened(ByVal intFrom As Integer, ByVal intCount As Integer) As String()
+        Dim strLines() As String = {}
+        For intTry = 1 To 50
+            If File.Exists(OpenedListFile) Then strLines = File.ReadAllLines(OpenedListFile).Skip(intFrom).ToArray()
+            If strLines.Length >= intCount Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return strLines
+    End Function
+
+    Private Shared Function OpenedCount() As Integer
+        Return If(File.Exists(OpenedListFile), File.ReadAllLines(OpenedListFile).Length, 0)
+    End Function
+
+    <Fact>
+    Public Sub LicenceDialogShowsTrialAndRefusesActivationHere()
+        ResetRegistry()
+        Dim intFrom = OpenedCount()
+        Dim lstSeen As New List(Of String)
+        Dim objDialog As New Answer("This product can be evaluated", DialogResult.Cancel,
+                                    Sub(f)
+                                        Dim frm As fLicense = f
+                                        lstSeen.Add(frm.lblTrialDays.Text)
+                                        frm.txtRegisteredEmail.Text = "user@example.com"
+                                        frm.cmdActivate.PerformClick()
+                                        lstSeen.Add(frm.lblWarning.Text)
+                                        ' The key goes to the licence server, which can't be reached here.
+                                        frm.txtCode.Text = "ABCD-1234-EL"
+                                        frm.cmdActivate.PerformClick()
+                                        lstSeen.Add(frm.lblWarning.Text & "|" & frm.lblFailedMessage.Text)
+                                        frm.cmdBuyNow.PerformClick()
+                                    End Sub)
+        Ui(Sub()
+               Dim frm = StartTests.StartProgram()
+               frm.LicenseInformationToolStripMenuItem.PerformClick()
+               Assert.False(blnRegistered)
+               Assert.Equal("Unregistered version!", frm.sb.Items("List").Text)
+           End Sub, objDialog)
+        Assert.Equal({"You have 30 days left to evaluate the product.",
+                      "Registered Email and license key are required fields!",
+                      "Invalid License Information!|Possible Reason: Please check your internet connection!"}, lstSeen)
+        Assert.Equal({PURCHASE_PAGE}, Opened(intFrom, 1))
+    End Sub
+
+    <Fact>
+    Public Sub HelpMenuOpensManualAndPagesAndShowsAbout()
+        Dim intFrom = OpenedCount()
+        Dim objAbout As New Answer("About Database Exporter for SharePoint")
+        Ui(Sub()
+               Dim frm = StartTests.StartProgram()
+               frm.HelpManualToolStripMenuItem.PerformClick()
+               frm.ContactUsToolStripMenuItem.PerformClick()
+               frm.PurchaseALicenseToolStripMenuItem.PerformClick()
+               frm.VisitProductWebsiteToolStripMenuItem.PerformClick()
+               frm.AboutThisProductToolStripMenuItem.PerformClick()
+           End Sub, objAbout)
+        Dim strOpened = Opened(intFrom, 4)
+        ' The manual next to the program's assembly (xunit runs a shadow copy of it, so the shipped
+        ' file is looked for in the build folder).
+        Assert.StartsWith("%PDF", File.ReadAllText(Path.Combine(Path.GetDirectoryName(New Uri(GetType(fMain).Assembly.CodeBase).LocalPath), "OLAPStatisticsSP.pdf")))
+        ' The opener runs apart from the program, so the order of its notes is not kept.
+        Dim strExpected = {Path.Combine(Path.GetDirectoryName(GetType(fMain).Assembly.Location), "OLAPStatisticsSP.pdf"), "https://www.peldenor.example/contact/", PURCHASE_PAGE, HOME_PAGE}
+        Assert.Equal(strExpected.OrderBy(Function(s) s), strOpened.OrderBy(Function(s) s))
+        Assert.Contains("PeldeNor Database Exporter for SharePoint", objAbout.Seen(0))
+        Assert.Contains("Version " & Application.ProductVersion & " (" & If(IntPtr.Size = 8, "64-bit", "32-bit") & ")", objAbout.Seen(0))
+    End Sub
+
+    <Fact>
+    Public Sub HandledErrorShowsReportAndOpenEmailLeavesADraft()
+        Dim strDrafts = Path.Combine(ScratchFolder, "drafts")
+        Dim lstSeen As New List(Of String)
+        Dim objReport As New Answer("An unknown exception has occured", DialogResult.Cancel,
+                                    Sub(f)
+                                        Dim frm As frmErrorReport = f
+                                        lstSeen.Add(frm.txtReport.Text)
+                                        frm.cmdViewReport.PerformClick()
+                                        lstSeen.Add(frm.Height)
+                                        frm.cmdViewReport.PerformClick()
+                                        lstSeen.Add(frm.Height)
+                                        frm.cmdOpenEmail.PerformClick()
+                                    End Sub)
+        Directory.CreateDirectory(strDrafts)
+        Dim strBefore = Directory.GetFiles(strDrafts)
+        ' fNZ meets a value it can't convert: its handler reports it.
+        Ui(Sub() fNZ("not a number", VariantType.Integer, 0), objReport)
+        Assert.Contains("At Line: 60" & vbCrLf & "In Function: FileModule.fNZ", lstSeen(0))
+        Assert.Equal({"450", "225"}, lstSeen.Skip(1))
+        Dim strDraft = File.ReadAllText(Directory.GetFiles(strDrafts).Except(strBefore).Single())
+        Assert.Contains("To: error@vendor.example", strDraft)
+        Assert.Contains(lstSeen(0), strDraft)
+    End Sub
+
+    <Fact>
+    Public Sub KBDialogShowsTheMessageAndOpensTheLink()
+        Dim intFrom = OpenedCount()
+        Dim strSuggestion As String = ""
+        Dim objKB As New Answer("Attention Needed!", DialogResult.Cancel,
+                                Sub(f)
+                                    Dim frm As frmErrorKBDialog = f
+                                    strSuggestion = frm.txtSuggestion.Text
+                                    frm.cmdOpenKB.PerformClick()
+                                End Sub)
+        Ui(Sub() ShowErrorPeldeNorKBSite(KB_422, "The 'Microsoft.ACE.OLEDB.12.0' provider is not registered on the local machine.", 5, 110, "DB.Initialize"), objKB)
+        Assert.Contains("Exception Description: The 'Microsoft.ACE.OLEDB.12.0' provider is not registered on the local machine.", strSuggestion)
+        Assert.Contains(KB_422, strSuggestion)
+        Assert.Equal({KB_422}, Opened(intFrom, 1))
+    End Sub
+
+End Class
