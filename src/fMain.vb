@@ -1380,9 +1380,9 @@ Errorhandler:
 
     ''' <summary>
     ''' Adds a favourite to the front of the Favorites value. Each line holds "url;list;guid". A
-    ''' favourite with the same URL and list name, ignoring case, is not added again. Existing lines
-    ''' are rewritten with the URL lowercased. Each line needs at least three ";" parts, otherwise
-    ''' arrVar(2) raises an error and nothing is written.
+    ''' favourite with the same URL (with or without its end slash) and list name, ignoring case,
+    ''' is not added again. Existing lines are rewritten with the URL lowercased. Each line needs
+    ''' at least three ";" parts, otherwise arrVar(2) raises an error and nothing is written.
     ''' </summary>
     Private Sub saveListToFavorites(ByVal strURL As String, ByVal strListName As String, ByVal strGUID As String)
 
@@ -1417,7 +1417,7 @@ Errorhandler:
 
 140:                arrVar = Split(vVar, ";")
 
-150:                If LCase(CType(arrVar(0), String)) = LCase(strURL) And LCase(CType(arrVar(1), String)) = LCase(strListName) Then
+150:                If LCase(fncClearEndSlash(CType(arrVar(0), String))) = LCase(fncClearEndSlash(strURL)) And LCase(CType(arrVar(1), String)) = LCase(strListName) Then
 160:                    blnAvailable = False
 170:                    Exit For
                     End If

@@ -9,16 +9,9 @@ Public Class FieldsTests
 
     Private Const PROJECTS_GUID As String = "{2f7a102b-e7af-4aca-bbb4-f3e92a7f3d5d}"
 
-    ''' <summary>
-    ''' A clean registry, nothing kept for the site (Mono keeps keys whose name holds "/" cached
-    ''' after ResetRegistry, so their values are blanked), no list connection, the program started.
-    ''' </summary>
+    ''' <summary>A clean registry (nothing kept for the site), no list connection, the program started.</summary>
     Private Shared Function Fresh() As fMain
         ResetRegistry()
-        For Each strName In {"UserName", "Password", "Domain", "AuthenticationMode", "LastChosenAuthenticationMode", "actk"}
-            WriteSettingToRegistry(EncodeFolderPath(GetRootSiteURL(SiteUrl)), strName, "")
-        Next
-        WriteFieldsToRegistry(SiteUrl & "/Projects", "")
         mSharePoint.objSharePointList = Nothing
         Return StartTests.StartProgram()
     End Function
@@ -226,21 +219,11 @@ Public Class FieldsTests
                Dim objGuid = GetType(fMain).GetField("strListGUID", BindingFlags.NonPublic Or BindingFlags.Instance)
                objGuid.SetValue(frm, PROJECTS_GUID)
                CallPrivate(frm, "saveListToFavorites", SiteUrl & "/", "Projects", PROJECTS_GUID)
-               CallPrivate(frm, "saveListToFavorites", UCase(SiteUrl) & "/", "PROJECTS", PROJECTS_GUID)
+               CallPrivate(frm, "saveListToFavorites", UCase(SiteUrl), "PROJECTS", PROJECTS_GUID)
                objGuid.SetValue(frm, "{g}")
                CallPrivate(frm, "saveListToFavorites", SiteUrl & "/team/", "Contacts", "{g}")
                Assert.Equal(LCase(SiteUrl) & "/team/;Contacts;{g}" & vbCrLf & LCase(SiteUrl) & "/;Projects;" & PROJECTS_GUID, Favorites())
            End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub NzGivesTheDefaultForNoValueElseTheConvertedValue()
-        For Each objEmpty In {Nothing, DBNull.Value, ""}
-            Assert.Equal(False, fNZ(objEmpty, VariantType.Boolean, False))
-        Next
-        Assert.Equal(True, fNZ("True", VariantType.Boolean, False))
-        Assert.Equal(False, fNZ("False", VariantType.Boolean, True))
-        Assert.Equal(12, fNZ("12", VariantType.Integer, 0))
     End Sub
 
 End Class

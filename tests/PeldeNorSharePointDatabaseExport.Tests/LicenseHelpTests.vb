@@ -66,7 +66,7 @@ Public Class LicenseHelpTests
         Dim strExpected = {Path.Combine(Path.GetDirectoryName(GetType(fMain).Assembly.Location), "OLAPStatisticsSP.pdf"), "https://www.peldenor.example/contact/", PURCHASE_PAGE, HOME_PAGE}
         Assert.Equal(strExpected.OrderBy(Function(s) s), strOpened.OrderBy(Function(s) s))
         Assert.Contains("PeldeNor Database Exporter for SharePoint", objAbout.Seen(0))
-        Assert.Contains("Version " & Application.ProductVersion & " (" & If(IntPtr.Size = 8, "64-bit", "32-bit") & ")", objAbout.Seen(0))
+        Assert.Contains("Version " & fncAppVersion() & " (" & If(IntPtr.Size = 8, "64-bit", "32-bit") & ")", objAbout.Seen(0))
     End Sub
 
     <Fact>

@@ -31,7 +31,7 @@ Public Class StartTests
     ''' Runs body with the all-users settings file as body leaves it, then puts the file back as it
     ''' was (or deletes it), so that the machine is never left registered.
     ''' </summary>
-    Friend Shared Sub WithSettingsFile(ByVal body As Action)
+    Private Shared Sub WithSettingsFile(ByVal body As Action)
         Dim strPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PeldeNor", "DBES", "Settings.xml")
         Dim strOld = If(File.Exists(strPath), File.ReadAllText(strPath), Nothing)
         Try
@@ -43,7 +43,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>Saves a key as a successful activation does (SaveLicenseToSettingsFile) and returns its message.</summary>
-    Friend Shared Function SaveKey(ByVal strKey As String) As String
+    Private Shared Function SaveKey(ByVal strKey As String) As String
         strLicensedKey = strKey
         strRegisteredEmail = "user@example.com"
         Return SaveLicenseToSettingsFile(Strings.Right(strKey, 2) = "DX")

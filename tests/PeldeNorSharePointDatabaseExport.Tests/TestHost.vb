@@ -109,9 +109,12 @@ Public Module TestHost
 
     ''' <summary>Clears everything the program keeps in the registry.</summary>
     Public Sub ResetRegistry()
+        ' Mono keeps opened keys in a cache, even keys whose folders are gone, and keeps the ones
+        ' whose names hold "/" (the per-site ones) after the delete.
+        Dim objCache = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        objCache.Clear()
         Registry.CurrentUser.DeleteSubKeyTree("Software\PeldeNor\DBES", False)
-        ' Mono keeps keys whose names hold "/" (the per-site ones) in a cache after the delete.
-        GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing).Clear()
+        objCache.Clear()
     End Sub
 
     ''' <summary>Lets the UI thread handle pending messages while a test waits for a form.</summary>
