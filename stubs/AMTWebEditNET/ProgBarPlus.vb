@@ -72,10 +72,16 @@ Namespace AMTWebEditNET
                 Return intValue
             End Get
             Set(value As Integer)
+                Dim intOldLength = BarLength()
                 intValue = value
-                Invalidate()
+                ' Redrawn only when the drawn length changes: an export sets Value once a row.
+                If BarLength() <> intOldLength Then Invalidate()
             End Set
         End Property
+
+        Private Function BarLength() As Integer
+            Return CInt(If(Max > Min, Math.Max(0, Math.Min(1, (intValue - Min) / CSng(Max - Min))), 0) * Width)
+        End Function
 
         Public Property CylonRun As Boolean
             Get

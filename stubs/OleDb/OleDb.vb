@@ -85,7 +85,8 @@ Namespace OleDbStandIn
 
         Private Sub Attach(strFile As String)
             Close()
-            Inner = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = strFile}.ConnectionString)
+            ' Not waiting for each write to reach the disk keeps a large export fast.
+            Inner = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = strFile, .SyncMode = SynchronizationModes.Off}.ConnectionString)
             Inner.Open()
         End Sub
 

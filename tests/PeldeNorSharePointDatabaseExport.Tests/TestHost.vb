@@ -25,7 +25,6 @@ Public Module TestHost
         SyncLock objLock
             If objMarshal IsNot Nothing Then Return
             Directory.CreateDirectory(ScratchFolder)
-            Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
             Environment.SetEnvironmentVariable("SP_TOKEN_SERVICE_URL", "http://localhost:" & Port & "/_token")
             Environment.SetEnvironmentVariable("OLEDB_SERVERS_ROOT", Path.Combine(ScratchFolder, "servers"))
             Environment.SetEnvironmentVariable("OUTLOOK_DRAFTS_DIR", Path.Combine(ScratchFolder, "drafts"))
@@ -159,6 +158,8 @@ Friend Class DialogAnswerer
 
     Public Sub New(ByVal answers() As Answer, ByVal lstUnexpected As List(Of String))
         AddHandler objTimer.Tick, Sub()
+                                      ' A dialog shown again after it was hidden is answered again.
+                                      lstHandled.RemoveAll(Function(f) f.IsDisposed OrElse Not f.Visible)
                                       For Each objForm In Application.OpenForms.Cast(Of Form).ToList()
                                           If Not objForm.Modal OrElse Not objForm.Visible OrElse lstHandled.Contains(objForm) Then Continue For
                                           lstHandled.Add(objForm)
