@@ -120,35 +120,17 @@ L0:
    End Sub
    '
    ''' <summary>
-   ''' Nothing, DBNull or "" give objDefault; any other value comes back converted to intType,
-   ''' e.g. fNZ("True", VariantType.Boolean, False) gives True.
+   ''' Nothing, DBNull or "" give objDefault; any other value comes back as it is, or as a Boolean
+   ''' for VariantType.Boolean (the grid's include box text), e.g. fNZ("True", VariantType.Boolean, False)
+   ''' gives True.
    ''' </summary>
    Public Function fNZ(objValue As Object, intType As VariantType, objDefault As Object) As Object
 10:      On Error GoTo L0
 20:      If objValue Is Nothing OrElse IsDBNull(objValue) OrElse (TypeOf objValue Is String AndAlso objValue = "") Then Return objDefault
-30:      Select Case intType
-            Case VariantType.Boolean
-40:            Return CBool(objValue)
-            Case VariantType.Short
-50:            Return CShort(objValue)
-            Case VariantType.Integer
-60:            Return CInt(objValue)
-            Case VariantType.Long
-70:            Return CLng(objValue)
-            Case VariantType.Single
-80:            Return CSng(objValue)
-            Case VariantType.Double
-90:            Return CDbl(objValue)
-            Case VariantType.Decimal, VariantType.Currency
-100:           Return CDec(objValue)
-            Case VariantType.Date
-110:           Return CDate(objValue)
-            Case VariantType.String
-120:           Return CStr(objValue)
-130:     End Select
-140:     Return objValue
+30:      If intType = VariantType.Boolean Then Return CBool(objValue)
+40:      Return objValue
 L0:
-150:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileModule.fNZ")
+50:      subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileModule.fNZ")
    End Function
    '
    ''' <summary>

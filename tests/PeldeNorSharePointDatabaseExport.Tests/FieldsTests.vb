@@ -3,7 +3,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' J6 choose fields, J7 save the configuration, J8 favorites, and the rules they rest on: the
-''' chosen-fields record round trip, a favourite added once, fNZ reading grid text.
+''' chosen-fields record round trip, a favourite added once.
 ''' </summary>
 Public Class FieldsTests
 

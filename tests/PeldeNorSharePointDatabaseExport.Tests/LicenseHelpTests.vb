@@ -86,8 +86,8 @@ Public Class LicenseHelpTests
         Directory.CreateDirectory(strDrafts)
         Dim strBefore = Directory.GetFiles(strDrafts)
         ' fNZ meets a value it can't convert: its handler reports it.
-        Ui(Sub() fNZ("not a number", VariantType.Integer, 0), objReport)
-        Assert.Contains("At Line: 60" & vbCrLf & "In Function: FileModule.fNZ", lstSeen(0))
+        Ui(Sub() fNZ("not a yes or no", VariantType.Boolean, False), objReport)
+        Assert.Contains("At Line: 30" & vbCrLf & "In Function: FileModule.fNZ", lstSeen(0))
         Assert.Equal({"450", "225"}, lstSeen.Skip(1))
         Dim strDraft = File.ReadAllText(Directory.GetFiles(strDrafts).Except(strBefore).Single())
         Assert.Contains("To: error@vendor.example", strDraft)
