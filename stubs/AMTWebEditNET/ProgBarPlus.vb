@@ -120,8 +120,8 @@ Namespace AMTWebEditNET
             End If
         End Sub
 
-        ' LinearGradient blends the BarColorBlend colours; Texture paints BarStyleTexture, or the hatch
-        ' of BarColorSolid on BarColorSolidB when there is no picture.
+        ' LinearGradient blends the BarColorBlend colours; Texture paints the hatch of BarColorSolid on
+        ' BarColorSolidB (the designers set BarStyleTexture only to Nothing, so no picture is drawn).
         Private Sub FillBar(objGraphics As Graphics, rctFill As RectangleF)
             If rctFill.Width < 1 Then Return
             Dim objBrush As Brush
@@ -129,8 +129,6 @@ Namespace AMTWebEditNET
                 Dim objGradient As New LinearGradientBrush(rctFill, BarColorSolid, BarColorSolidB, BarStyleLinear)
                 objGradient.InterpolationColors = New ColorBlend With {.Colors = BarColorBlend.iColor, .Positions = BarColorBlend.iPoint}
                 objBrush = objGradient
-            ElseIf BarStyleTexture IsNot Nothing Then
-                objBrush = New TextureBrush(BarStyleTexture)
             Else
                 objBrush = New HatchBrush(BarStyleHatch, BarColorSolid, BarColorSolidB)
             End If

@@ -24,7 +24,6 @@ Namespace Microsoft.SharePoint.Client
     Public Enum ClientAuthenticationMode
         [Default] = 0
         FormsAuthentication = 1
-        Anonymous = 2
     End Enum
 
     Public Class FormsAuthenticationLoginInfo
@@ -553,12 +552,12 @@ Namespace Microsoft.SharePoint.Client
         Friend Overrides Sub Fill(xValues As XElement)
             dicFieldValues = New Dictionary(Of String, Object)
             For Each xValue In xValues.Elements("V")
-                dicFieldValues(xValue.@N) = ParseValue(xValue.@T, xValue.Value, xValue.@E)
+                dicFieldValues(xValue.@N) = ParseValue(xValue.@T, xValue.Value)
             Next
         End Sub
 
         ''' <summary>Reads a value as the site file writes it: "id;#text", ";#a;#b;#", "url, description".</summary>
-        Private Shared Function ParseValue(strType As String, strRaw As String, strEmail As String) As Object
+        Private Shared Function ParseValue(strType As String, strRaw As String) As Object
             If strType Is Nothing Then Return Nothing
             Dim strParts As String() = strRaw.Split({";#"}, StringSplitOptions.None)
             Dim intComma As Integer = strRaw.IndexOf(", ")
@@ -572,9 +571,9 @@ Namespace Microsoft.SharePoint.Client
                 Case "b"
                     Return strRaw = "1" OrElse String.Equals(strRaw, "true", StringComparison.OrdinalIgnoreCase)
                 Case "l"
-                    Return New FieldLookupValue With {.LookupId = CInt(strParts(0)), .LookupValue = strParts(strParts.Length - 1)}
+                    Return New FieldLookupValue With {.LookupValue = strParts(strParts.Length - 1)}
                 Case "u"
-                    Return New FieldUserValue With {.LookupId = CInt(strParts(0)), .LookupValue = strParts(strParts.Length - 1), .Email = strEmail}
+                    Return New FieldUserValue With {.LookupValue = strParts(strParts.Length - 1)}
                 Case "a"
                     If intComma < 0 Then Return New FieldUrlValue With {.Url = strRaw, .Description = strRaw}
                     Return New FieldUrlValue With {.Url = strRaw.Substring(0, intComma), .Description = strRaw.Substring(intComma + 2)}
@@ -586,13 +585,11 @@ Namespace Microsoft.SharePoint.Client
     End Class
 
     Public Class FieldLookupValue
-        Public Property LookupId As Integer
         Public Property LookupValue As String
     End Class
 
     Public Class FieldUserValue
         Inherits FieldLookupValue
-        Public Property Email As String
     End Class
 
     Public Class FieldUrlValue

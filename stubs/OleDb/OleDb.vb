@@ -44,12 +44,6 @@ Namespace OleDbStandIn
             ConnectionString = strConnectionString
         End Sub
 
-        Public ReadOnly Property State As ConnectionState
-            Get
-                Return If(Inner Is Nothing, ConnectionState.Closed, Inner.State)
-            End Get
-        End Property
-
         Public Sub Open()
             Dim objBuilder As New DbConnectionStringBuilder With {.ConnectionString = ConnectionString}
             Dim strSource As String = Replace(Setting(objBuilder, "Data Source"), "\", "/")
@@ -187,11 +181,6 @@ Namespace OleDbStandIn
         Public Function Fill(tblData As DataTable) As Integer
             Inner.SelectCommand.Connection = objConnection.Inner
             Return Inner.Fill(tblData)
-        End Function
-
-        Public Function Fill(objDataSet As DataSet) As Integer
-            Inner.SelectCommand.Connection = objConnection.Inner
-            Return Inner.Fill(objDataSet)
         End Function
 
         Public Function Update(tblData As DataTable) As Integer

@@ -172,7 +172,7 @@ Module mSharePointServer
                             xResult.Add(xList.Elements("Field").Select(Function(f) New XElement("Field", FieldValues(f, xList))))
                         Case "Items"
                             Try
-                                AddItems(xResult, xList, xLoad, xUser)
+                                AddItems(xResult, xList, xLoad)
                             Catch ex As Exception
                                 Return ErrorResponse("Microsoft.SharePoint.SPException", "Cannot complete this action. " & ex.Message)
                             End Try
@@ -212,10 +212,10 @@ Module mSharePointServer
     End Function
 
     ''' <summary>
-    ''' The items the CAML ViewXml selects: Where, ViewFields (ID always included; none = all fields),
+    ''' The items the CAML ViewXml selects: Where (see Test), ViewFields (ID always included; none = all fields),
     ''' OrderBy ID, RowLimit and paging. The position is "Paged=TRUE&amp;p_ID=&lt;last ID of the page&gt;".
     ''' </summary>
-    Private Sub AddItems(xResult As XElement, xList As XElement, xLoad As XElement, xUser As XElement)
+    Private Sub AddItems(xResult As XElement, xList As XElement, xLoad As XElement)
         Dim strViewXml As String = xLoad.Element("ViewXml").Value
         Dim xView As XElement = If(strViewXml.Trim() = "", New XElement("View"), XElement.Parse(strViewXml))
         Dim xFields As Dictionary(Of String, XElement) = xList.Elements("Field").ToDictionary(Function(f) f.@Name, StringComparer.OrdinalIgnoreCase)
@@ -224,7 +224,7 @@ Module mSharePointServer
         Dim blnDescending As Boolean = xOrder IsNot Nothing AndAlso String.Equals(xOrder.@Ascending, "FALSE", StringComparison.OrdinalIgnoreCase)
         Dim intLastId As Integer = If(blnDescending, Integer.MaxValue, 0)
         If xLoad.@Paging <> "" Then intLastId = CInt(xLoad.@Paging.Substring(xLoad.@Paging.IndexOf("p_ID=") + 5))
-        Dim lstItems As List(Of XElement) = xList.Elements("Item").Where(Function(i) If(blnDescending, CInt(i.@ID) < intLastId, CInt(i.@ID) > intLastId) AndAlso (xWhere Is Nothing OrElse Test(xWhere, i, xFields, xUser))).OrderBy(Function(i) CInt(i.@ID)).ToList()
+        Dim lstItems As List(Of XElement) = xList.Elements("Item").Where(Function(i) If(blnDescending, CInt(i.@ID) < intLastId, CInt(i.@ID) > intLastId) AndAlso (xWhere Is Nothing OrElse Test(xWhere, i, xFields))).OrderBy(Function(i) CInt(i.@ID)).ToList()
         If blnDescending Then lstItems.Reverse()
         Dim strRowLimit As String = xView.Descendants("RowLimit").Select(Function(r) r.Value).FirstOrDefault()
         If strRowLimit <> "" AndAlso lstItems.Count > CInt(strRowLimit) Then
@@ -242,7 +242,7 @@ Module mSharePointServer
         Next
     End Sub
 
-    ''' <summary>One value as &lt;V N="name" T="type letter" [E="user e-mail"]&gt;raw text&lt;/V&gt;; no T when empty.</summary>
+    ''' <summary>One value as &lt;V N="name" T="type letter"&gt;raw text&lt;/V&gt;; no T when empty.</summary>
     Private Function ItemValue(xField As XElement, strRaw As String) As XElement
         Dim xValue As New XElement("V", New XAttribute("N", xField.@Name))
         If strRaw Is Nothing OrElse strRaw = "" Then Return xValue
@@ -255,59 +255,21 @@ Module mSharePointServer
             Case "Lookup" : strLetter = "l"
             Case "URL" : strLetter = "a"
             Case "MultiChoice" : strLetter = "m"
-            Case "User"
-                strLetter = "u"
-                Dim strId As String = strRaw.Split({";#"}, StringSplitOptions.None)(0)
-                xValue.SetAttributeValue("E", xSite.Elements("User").Where(Function(u) u.@Id = strId).Select(Function(u) u.@Email).FirstOrDefault())
+            Case "User" : strLetter = "u"
         End Select
         xValue.Add(New XAttribute("T", strLetter), strRaw)
         Return xValue
     End Function
 
     ''' <summary>
-    ''' A CAML condition: And, Or, IsNull, IsNotNull, Contains, Eq, Neq, Gt, Geq, Lt, Leq. Values compare as
-    ''' numbers when both are numbers, else as dates, else as text. A lookup or user value compares by its text
-    ''' (a user by its id against &lt;UserID/&gt;, the current user).
+    ''' A CAML condition: only Gt (the program sends &lt;Gt&gt; on ID), comparing the field's value with the
+    ''' Value as integers. An item without a value does not match.
     ''' </summary>
-    Private Function Test(xCondition As XElement, xItem As XElement, xFields As Dictionary(Of String, XElement), xUser As XElement) As Boolean
-        Select Case xCondition.Name.LocalName
-            Case "And" : Return xCondition.Elements.All(Function(c) Test(c, xItem, xFields, xUser))
-            Case "Or" : Return xCondition.Elements.Any(Function(c) Test(c, xItem, xFields, xUser))
-        End Select
+    Private Function Test(xCondition As XElement, xItem As XElement, xFields As Dictionary(Of String, XElement)) As Boolean
+        If xCondition.Name.LocalName <> "Gt" Then Throw New NotSupportedException("CAML element " & xCondition.Name.LocalName & " is not supported by the SharePoint server stand-in.")
         Dim xField As XElement = Nothing
         xFields.TryGetValue(xCondition.Element("FieldRef").@Name, xField)
         Dim strValue As String = If(xField Is Nothing, Nothing, xItem.Attribute(xField.@Name)?.Value)
-        If strValue Is Nothing Then strValue = ""
-        Dim xValue As XElement = xCondition.Element("Value")
-        Dim strWanted As String = If(xValue Is Nothing, "", xValue.Value)
-        Dim blnUserId As Boolean = xValue IsNot Nothing AndAlso xValue.Element("UserID") IsNot Nothing
-        If blnUserId Then strWanted = xUser.@Id
-        If strValue.Contains(";#") AndAlso (xField.@Type = "Lookup" OrElse xField.@Type = "User") Then
-            Dim strParts As String() = strValue.Split({";#"}, StringSplitOptions.None)
-            strValue = If(blnUserId, strParts(0), strParts(strParts.Length - 1))
-        End If
-        Select Case xCondition.Name.LocalName
-            Case "IsNull" : Return strValue = ""
-            Case "IsNotNull" : Return strValue <> ""
-            Case "Contains" : Return strValue.IndexOf(strWanted, StringComparison.OrdinalIgnoreCase) >= 0
-        End Select
-        Dim intCompare As Integer = Compare(strValue, strWanted)
-        Select Case xCondition.Name.LocalName
-            Case "Eq" : Return intCompare = 0
-            Case "Neq" : Return intCompare <> 0
-            Case "Gt" : Return intCompare > 0
-            Case "Geq" : Return intCompare >= 0
-            Case "Lt" : Return intCompare < 0
-            Case "Leq" : Return intCompare <= 0
-        End Select
-        Throw New NotSupportedException("CAML element " & xCondition.Name.LocalName & " is not supported by the SharePoint server stand-in.")
-    End Function
-
-    Private Function Compare(strA As String, strB As String) As Integer
-        Dim dblA, dblB As Double
-        Dim dtmA, dtmB As Date
-        If Double.TryParse(strA, NumberStyles.Float, CultureInfo.InvariantCulture, dblA) AndAlso Double.TryParse(strB, NumberStyles.Float, CultureInfo.InvariantCulture, dblB) Then Return dblA.CompareTo(dblB)
-        If Date.TryParse(strA, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, dtmA) AndAlso Date.TryParse(strB, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, dtmB) Then Return dtmA.Ticks.CompareTo(dtmB.Ticks)
-        Return String.Compare(strA, strB, StringComparison.OrdinalIgnoreCase)
+        Return strValue IsNot Nothing AndAlso CInt(strValue) > CInt(xCondition.Element("Value").Value)
     End Function
 End Module
