@@ -370,7 +370,6 @@ ErrHandler:
 80:     pFields.Dock = DockStyle.Fill
 90:     tlpRight.Dock = DockStyle.Fill
 
-100:    splitMain.Visible = False
 110:    pFields.Visible = False
 
 120:    lblProgressMain.Text = "Enter a SharePoint site URL to proceed"
@@ -406,6 +405,8 @@ ErrHandler:
             End If
 310:
         End With
+        ' Hidden only now: a hidden SplitContainer keeps its first width, and scales the distance when shown.
+100:    splitMain.Visible = False
 
         'Set registry transport security
 320:    System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
@@ -1521,6 +1522,7 @@ Errorhandler:
 320:                pb.Visible = False
 
 330:                lblWarning.Text = "Invalid site or credential! Please try again!"
+335:                lblWarning.Visible = True
 340:                lblProgressMain.Text = "Please enter a valid SharePoint site and credential!"
 350:
                 End If

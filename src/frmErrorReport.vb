@@ -1,11 +1,13 @@
 Public Class frmErrorReport
 
     Private Sub cmdCancel_Click(sender As System.Object, e As System.EventArgs) Handles cmdCancel.Click
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 
     Private Sub cmdOpenEmail_Click(sender As System.Object, e As System.EventArgs) Handles cmdOpenEmail.Click
 
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Hide()
 
         Call subOpenEmail(txtReport.Text)

@@ -26,12 +26,12 @@ Module mLicense
     Private Const EXTENDED_TRIAL_DAYS As Integer = 15
 
     ''' <summary>
-    ''' Days left of a trial of intDays that began on strStartDate; an unreadable date or one in
-    ''' the future leaves no days.
+    ''' Days left of a trial of intDays that began on strStartDate; an unreadable date leaves no
+    ''' days.
     ''' </summary>
     Private Function fncDaysLeft(strStartDate As String, intDays As Integer) As Integer
         Dim dtStart As Date
-        If Not Date.TryParseExact(strStartDate, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.None, dtStart) Or dtStart > Today Then Return 0
+        If Not Date.TryParseExact(strStartDate, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.None, dtStart) Then Return 0
         Return Math.Max(0, intDays - CInt(DateDiff(DateInterval.Day, dtStart, Today)))
     End Function
 

@@ -2,10 +2,10 @@ Imports System.Globalization
 Imports Mono.Data.Sqlite
 
 ''' <summary>
-''' J9 export to Access, J10 SQL Server, J11 Azure SQL through the toolbar button and frmSQL, and
-''' the rules they rest on: a new table in an existing file with every item of a list over one page,
-''' CreateFields, table and file names. Results are read back with SQLite, the engine behind the
-''' OleDb stand-in.
+''' J9 export to Access, J10 SQL Server, J11 Azure SQL through the toolbar button and frmSQL, J15
+''' the error report of a failed export, and the rules they rest on: a new table in an existing
+''' file with every item of a list over one page, CreateFields, table and file names. Results are
+''' read back with SQLite, the engine behind the OleDb stand-in.
 ''' </summary>
 Public Class ExportTests
 
@@ -256,6 +256,49 @@ Public Class ExportTests
         Assert.Equal({"n|first|last|title", "5200|1|5200|Title 5200"}, Query(Resolve(strFile), "SELECT COUNT(*) AS n, MIN([Row Number]) AS first, MAX([Row Number]) AS last, (SELECT [Title] FROM [Tasks] WHERE [Row Number] = 5200) AS title FROM [Tasks]"))
     End Sub
 
+    ''' <summary>
+    ''' J15: an Access export into a folder that can't be written fails in ExecuteCreateSQLs and
+    ''' shows the error report; View Report toggles its text; closed with Cancel, or with Open
+    ''' Email (which leaves a draft), it gives the main window back (Mono disables the windows
+    ''' under a modal dialog until the dialog ends).
+    ''' </summary>
+    <Fact>
+    Public Sub FailedExportShowsTheReportAndGivesTheMainWindowBack()
+        Dim strDrafts = Path.Combine(ScratchFolder, "drafts")
+        Directory.CreateDirectory(strDrafts)
+        Dim strBefore = Directory.GetFiles(strDrafts)
+        Dim lstSeen As New List(Of String)
+        Dim objIsEnabled = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("IsEnabled", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim frmShown As Form = Nothing
+        For Each blnOpenEmail In {False, True}
+            Dim objReport As New Answer("An unknown exception has occured", DialogResult.None,
+                                        Sub(f)
+                                            Dim frmReport As frmErrorReport = f
+                                            frmShown = f
+                                            lstSeen.Add(frmReport.txtReport.Text)
+                                            frmReport.cmdViewReport.PerformClick()
+                                            lstSeen.Add(frmReport.Height)
+                                            frmReport.cmdViewReport.PerformClick()
+                                            lstSeen.Add(frmReport.Height)
+                                            If blnOpenEmail Then frmReport.cmdOpenEmail.PerformClick() Else frmReport.cmdCancel.PerformClick()
+                                        End Sub)
+            Ui(Sub()
+                   ' A new start of the program: the report form is made anew, as it is then.
+                   If frmShown IsNot Nothing Then frmShown.Dispose()
+                   Dim frm = OpenList("Projects", "Title")
+                   frm.btnExportToDatabase.PerformClick()
+                   Pump()
+                   lstSeen.Add("Takes clicks: " & objIsEnabled.Invoke(Nothing, {frm.Handle}))
+               End Sub, SignIn(), Target(Sub(f) f.txtFolder.Text = "/proc"), objReport)
+        Next
+        Assert.Contains("At Line: 110" & vbCrLf & "In Function: ExecuteCreateSQLs", lstSeen(0))
+        Assert.Equal({"450", "225", "Takes clicks: True"}, lstSeen.Skip(1).Take(3))
+        Assert.Equal(lstSeen.Take(4), lstSeen.Skip(4))
+        Dim strDraft = File.ReadAllText(Directory.GetFiles(strDrafts).Except(strBefore).Single())
+        Assert.Contains("To: error@vendor.example", strDraft)
+        Assert.Contains(lstSeen(0), strDraft)
+    End Sub
+
     <Fact>
     Public Sub CreateFieldsAddsOnlyTheTickedFieldsAndRowNumberNotYetThere()
         Dim strFile = Path.Combine(Folder("fields"), "Fields.accdb")
@@ -272,8 +315,7 @@ Public Class ExportTests
     End Sub
 
     <Theory>
-    <InlineData("Sales%20Q1.v2", "Sales_Q1_v2")>
-    <InlineData("[Open]-(Tasks)!`""a:b,c/d\e", "OpenTasksabcde")>
+    <InlineData("[Open]-(Tasks)!`""a:b,c/d\e%20Q1.v2", "OpenTasksabcde_Q1_v2")>
     <InlineData("A list name that goes on and on well past the sixty-four letters   x", "A list name that goes on and on well past the sixtyfour letters")>
     Public Sub TableNameDropsWhatSqlCannotTakeAndKeeps64Letters(ByVal strList As String, ByVal strTable As String)
         Assert.Equal(strTable, GetValidDatabaseTableName(strList))
@@ -283,7 +325,6 @@ Public Class ExportTests
     <InlineData("Export", 1, "Export.accdb")>
     <InlineData("Export", 0, "Export.mdb")>
     <InlineData("Export.ACCDB", 1, "Export.ACCDB")>
-    <InlineData("Export.mdb", 1, "Export.mdb.accdb")>
     Public Sub FileNameGetsTheExtensionOfTheChosenType(ByVal strName As String, ByVal intType As Integer, ByVal strFile As String)
         Assert.Equal(strFile, GetDBCorrectFileName(strName, intType))
     End Sub

@@ -125,7 +125,6 @@ Public Class FieldsTests
                Tick(frm, "Budget")
                Tick(frm, "Title")
                frm.cmdSave.PerformClick()
-               frm.cmdSave.PerformClick()
                Assert.Equal("OLAP Configuration Saved!", frm.lblWarning.Text)
                Assert.True(frm.lblWarning.Visible)
                Assert.Equal("Budget;Budget;10:Title;Title;2", ReadFieldsFromRegistry(SiteUrl & "/Projects"))
@@ -183,6 +182,23 @@ Public Class FieldsTests
                Assert.False(frm.tlpRight.Visible)
            End Sub, objFavorites)
         Assert.Equal({"departments,projects:True", "departments:True", "departments:True", ":False", "projects:True", "projects:True"}, lstSeen)
+    End Sub
+
+    <Fact>
+    Public Sub FavouriteThatFailsToLoadShowsTheWarning()
+        Dim objFavorites As New Answer("Select a list from Favorites", DialogResult.OK, Sub(f) CType(f, fFavorites).cmdLoad.PerformClick())
+        Ui(Sub()
+               Dim frm = Fresh()
+               frm.txtURL.Text = SiteUrl
+               frm.cmdLoadURL.PerformClick()
+               Pump()
+               Assert.False(frm.lblWarning.Visible)
+               WriteToRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", LCase(SiteUrl) & "/;Gone;{0b0e5e2a-0000-4000-8000-000000000000}")
+               frm.cmdFavorites.PerformClick()
+               Pump()
+               Assert.Equal("Invalid site or credential! Please try again!", frm.lblWarning.Text)
+               Assert.True(frm.lblWarning.Visible)
+           End Sub, SignIn(), objFavorites)
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>J13 licence dialog, J14 help menu, J15 error report, J16 KB dialog.</summary>
+''' <summary>J13 licence dialog, J14 help menu, J16 KB dialog.</summary>
 Public Class LicenseHelpTests
 
     ''' <summary>The files and URLs handed to the system's opener since intFrom lines, once count have come.</summary>
@@ -70,31 +70,6 @@ Public Class LicenseHelpTests
     End Sub
 
     <Fact>
-    Public Sub HandledErrorShowsReportAndOpenEmailLeavesADraft()
-        Dim strDrafts = Path.Combine(ScratchFolder, "drafts")
-        Dim lstSeen As New List(Of String)
-        Dim objReport As New Answer("An unknown exception has occured", DialogResult.Cancel,
-                                    Sub(f)
-                                        Dim frm As frmErrorReport = f
-                                        lstSeen.Add(frm.txtReport.Text)
-                                        frm.cmdViewReport.PerformClick()
-                                        lstSeen.Add(frm.Height)
-                                        frm.cmdViewReport.PerformClick()
-                                        lstSeen.Add(frm.Height)
-                                        frm.cmdOpenEmail.PerformClick()
-                                    End Sub)
-        Directory.CreateDirectory(strDrafts)
-        Dim strBefore = Directory.GetFiles(strDrafts)
-        ' fNZ meets a value it can't convert: its handler reports it.
-        Ui(Sub() fNZ("not a yes or no", VariantType.Boolean, False), objReport)
-        Assert.Contains("At Line: 30" & vbCrLf & "In Function: FileModule.fNZ", lstSeen(0))
-        Assert.Equal({"450", "225"}, lstSeen.Skip(1))
-        Dim strDraft = File.ReadAllText(Directory.GetFiles(strDrafts).Except(strBefore).Single())
-        Assert.Contains("To: error@vendor.example", strDraft)
-        Assert.Contains(lstSeen(0), strDraft)
-    End Sub
-
-    <Fact>
     Public Sub KBDialogShowsTheMessageAndOpensTheLink()
         Dim intFrom = OpenedCount()
         Dim strSuggestion As String = ""
@@ -104,10 +79,12 @@ Public Class LicenseHelpTests
                                     strSuggestion = frm.txtSuggestion.Text
                                     frm.cmdOpenKB.PerformClick()
                                 End Sub)
-        Ui(Sub() ShowErrorPeldeNorKBSite(KB_422, "The 'Microsoft.ACE.OLEDB.12.0' provider is not registered on the local machine.", 5, 110, "DB.Initialize"), objKB)
+        ' As mDBCode's handlers call it for a missing ACE provider, with their link.
+        Dim strLink = "https://www.vendor.example/kb/the-microsoft-ace-oledb-12-0-provider-is-not-registered-on-the-local-machine-4-2/"
+        Ui(Sub() ShowErrorPeldeNorKBSite(strLink, "The 'Microsoft.ACE.OLEDB.12.0' provider is not registered on the local machine.", 5, 220, "Initialize"), objKB)
         Assert.Contains("Exception Description: The 'Microsoft.ACE.OLEDB.12.0' provider is not registered on the local machine.", strSuggestion)
-        Assert.Contains(KB_422, strSuggestion)
-        Assert.Equal({KB_422}, Opened(intFrom, 1))
+        Assert.Contains(strLink, strSuggestion)
+        Assert.Equal({strLink}, Opened(intFrom, 1))
     End Sub
 
 End Class

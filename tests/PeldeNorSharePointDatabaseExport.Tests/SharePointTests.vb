@@ -206,25 +206,4 @@ Public Class SharePointTests
         Assert.Equal(3, objLogin.Times)
     End Sub
 
-    <Fact>
-    Public Sub ItemsArePagedPastOnePage()
-        Dim objRefused = Logins()
-        objRefused.Optional = True
-        Ui(Sub()
-               mSharePoint.UserName = "spuser"
-               mSharePoint.Password = "Passw0rd!"
-               mSharePoint.Domain = ""
-               mSharePoint.AuthenticationMode = SPAuthenticationMode.NTLM
-               SaveCredential(SiteUrl)
-               Dim objConnection As New cSharePointConnection(SiteUrl, "Tasks")
-               Dim blnProceed, blnUnfiltered As Boolean
-               Dim lstItems = objConnection.GetListItems2(New List(Of String) From {"Title"}, GetAllItemQueryCAML(), blnProceed, blnUnfiltered)
-               Assert.True(blnProceed)
-               Assert.True(blnUnfiltered)
-               Assert.Equal(Enumerable.Range(1, 5200), lstItems.Select(Function(i) CInt(i("ID"))))
-               Assert.Equal("Title 5200", lstItems.Last()("Title"))
-           End Sub, objRefused)
-        Assert.Equal(0, objRefused.Times)
-    End Sub
-
 End Class

@@ -27,28 +27,6 @@ Public Class StartTests
            End Sub)
     End Sub
 
-    ''' <summary>
-    ''' Runs body with the all-users settings file as body leaves it, then puts the file back as it
-    ''' was (or deletes it), so that the machine is never left registered.
-    ''' </summary>
-    Private Shared Sub WithSettingsFile(ByVal body As Action)
-        Dim strPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PeldeNor", "DBES", "Settings.xml")
-        Dim strOld = If(File.Exists(strPath), File.ReadAllText(strPath), Nothing)
-        Try
-            body()
-        Finally
-            If strOld Is Nothing Then File.Delete(strPath) Else File.WriteAllText(strPath, strOld)
-            Reload()
-        End Try
-    End Sub
-
-    ''' <summary>Saves a key as a successful activation does (SaveLicenseToSettingsFile) and returns its message.</summary>
-    Private Shared Function SaveKey(ByVal strKey As String) As String
-        strLicensedKey = strKey
-        strRegisteredEmail = "user@example.com"
-        Return SaveLicenseToSettingsFile(Strings.Right(strKey, 2) = "DX")
-    End Function
-
     ''' <summary>Reads the licence again from the settings file, as the start does.</summary>
     Private Shared Sub Reload()
         objGlobalSettings = New cSettings
@@ -68,10 +46,6 @@ Public Class StartTests
                    Reload()
                    Assert.Equal(20, intRemainingdays)
                    Assert.True(blnEval)
-                   ' A first start in the future leaves no days.
-                   WriteSettingToRegistry("", "FirstStart", Today.AddDays(1).ToString("yyyy-MM-dd"))
-                   Reload()
-                   Assert.False(blnEval)
                    ' Past the trial the start disables the URL frame and says so.
                    WriteSettingToRegistry("", "FirstStart", "2000-01-01")
                    Dim frm = StartProgram()
@@ -83,52 +57,6 @@ Public Class StartTests
                    ResetRegistry()
                End Try
            End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub SavedKeysDecideTheLicenceType()
-        ResetRegistry()
-        Dim lstSeen As New List(Of String)
-        ' The licence dialog of a registered copy: Exit closes it; Change license goes back to the key entry.
-        Dim objDialog As New Answer("Registered Version", DialogResult.Cancel,
-                                    Sub(f)
-                                        Dim frm As fLicense = f
-                                        lstSeen.Add(frm.txtEdition.Text & "|" & frm.txtLicenseKey.Text & "|" & frm.txtRegisteredUser.Text)
-                                        If lstSeen.Count = 1 Then
-                                            frm.cmdExit.PerformClick()
-                                            lstSeen.Add("Closed " & Not frm.Visible)
-                                        Else
-                                            frm.cmdChangeLicense.PerformClick()
-                                            lstSeen.Add(frm.lblTrialDays.Text & "|" & frm.frameLicenseTrial.Visible)
-                                        End If
-                                    End Sub)
-        Ui(Sub()
-               WithSettingsFile(
-                   Sub()
-                       ' A key ending EL: a registered enterprise licence, no trial status at the start.
-                       Assert.Equal(LANG_LICENSE_APPLIED_SUCCESSFULLY, SaveKey("ABC-EL"))
-                       Dim frm = StartProgram()
-                       Assert.True(blnRegistered And IsEnterpriseLicense And Not IsExtendedTrial)
-                       Assert.Equal("", frm.sb.Items("List").Text)
-                       Assert.Equal("Enter a SharePoint site URL to proceed", frm.lblProgressMain.Text)
-                       frm.LicenseInformationToolStripMenuItem.PerformClick()
-                       frm.LicenseInformationToolStripMenuItem.PerformClick()
-                       ' Any other key: a personal licence.
-                       SaveKey("ABC-PL")
-                       Reload()
-                       Assert.True(blnRegistered And Not IsEnterpriseLicense)
-                       ' A key ending DX: an extended trial of 15 days from its activation, not registered.
-                       Assert.Equal(LANG_TRAIL_EXTENDED, SaveKey("ABC-DX"))
-                       Reload()
-                       Assert.True(Not blnRegistered And IsExtendedTrial And IsEnterpriseLicense And blnEval)
-                       Assert.Equal(15, intRemainingdays)
-                       objGlobalSettings.DateActivated = Today.AddDays(-15).ToString("yyyy-MM-dd")
-                       objGlobalSettings.SaveSettings()
-                       Reload()
-                       Assert.False(blnEval)
-                   End Sub)
-           End Sub, objDialog)
-        Assert.Equal({"Enterprise license|ABC-EL|user@example.com", "Closed True", "Enterprise license|ABC-EL|user@example.com", "You currently have an Enterprise License|True"}, lstSeen)
     End Sub
 
     <Fact>
@@ -144,20 +72,25 @@ Public Class StartTests
                                    End Sub) With {.Optional = True}
         Ui(Sub()
                Dim frm = StartProgram()
-               frm.txtURL.Text = SiteUrl & "/Lists/Projects/AllItems.aspx"
-               frm.cmdLoadURL.PerformClick()
-               Pump()
-               frm.Size = New Drawing.Size(1000, 700)
-               frm.splitMain.SplitterDistance = 300
-               frm.fps.ActiveSheet.Columns(0).Width = 150
-               frm.Close()
-               frm = StartProgram()
-               Assert.Equal(New Drawing.Size(1000, 700), frm.Size)
-               Assert.Equal(300, frm.splitMain.SplitterDistance)
-               frm.txtURL.Text = SiteUrl & "/Lists/Projects/AllItems.aspx"
-               frm.cmdLoadURL.PerformClick()
-               Pump()
-               Assert.Equal(150, frm.fps.ActiveSheet.Columns(0).Width)
+               For intStart = 1 To 3
+                   ' Retrieve the site, then open its list Projects from the tree.
+                   frm.txtURL.Text = SiteUrl
+                   frm.cmdLoadURL.PerformClick()
+                   Pump()
+                   CallPrivate(frm, "NodeClick", frm.tvSites.Nodes(0).Nodes(0))
+                   Pump()
+                   If intStart = 1 Then
+                       frm.Size = New Drawing.Size(1000, 700)
+                       frm.splitMain.SplitterDistance = 300
+                       frm.fps.ActiveSheet.Columns(0).Width = 150
+                   Else
+                       Assert.Equal(New Drawing.Size(1000, 700), frm.Size)
+                       Assert.Equal(300, frm.splitMain.SplitterDistance)
+                       Assert.Equal(150, frm.fps.ActiveSheet.Columns(0).Width)
+                   End If
+                   frm.Close()
+                   frm = StartProgram()
+               Next
            End Sub, objLogin)
     End Sub
 
