@@ -204,8 +204,11 @@ L0:
         ' This reports the table check only; whether the rows were written is returned through
         ' blnExportSuccess.
         Return _getsRecords
-' Any error ends with False and leaves blnExportSuccess as it was.
+' Any error ends with False and leaves blnExportSuccess as it was; the adapter and the shared
+' connection are released.
 L0:
+405:    If Not da Is Nothing Then da.Dispose()
+410:    subCloseConnection()
 420:    Return False
     End Function
 
@@ -790,6 +793,7 @@ L0:
         Err.Clear()
 320:    Exit Function
 L2:
+360:    cn.Close()
 370:    subGlobalErrorHandler(Err.Description, Err.Number, Erl, "DatabaseExists")
         ' Clears the error and goes to the shared cleanup. The result keeps whatever was set
         ' before the error.
@@ -1073,7 +1077,7 @@ L0:
 130:        Case DBDataType.eCurrency
 140:            DecDataType = "[money]"
 150:        Case DBDataType.eDouble
-160:            DecDataType = "[real]"
+160:            DecDataType = "[float]"
 170:        Case DBDataType.eUser
 180:            DecDataType = "[nvarchar] (255)"
 190:        Case DBDataType.eLookup
@@ -1177,6 +1181,9 @@ L0:
 420:    Exit Function
 
 L0:
+430:    ExecuteCreateSQLs = False
+440:    If Not objCMD Is Nothing Then objCMD.Dispose()
+450:    If Not objConn Is Nothing Then objConn.Dispose()
 460:    If InStr(Err.Description, "Microsoft.ACE.OLEDB.12.0") > 0 Then
 470:        ShowErrorPeldeNorKBSite("https://www.vendor.example/kb/the-microsoft-ace-oledb-12-0-provider-is-not-registered-on-the-local-machine-4-2/", Err.Description, Err.Number, Erl, "ExecuteCreateSQLs")
 480:        Err.Clear()

@@ -199,9 +199,10 @@ Public Class ExportTests
                frm.btnExportToDatabase.PerformClick()
                Assert.Equal("Export to Database Completed (sql1\Demo)", frm.lblWarning.Text)
                lstAfter.Add(Query(Path.Combine(strServer, "Demo.sqlite"), "SELECT * FROM [Projects]"))
-               Tick(frm, "Budget")
+               Tick(frm, "Budget", "Progress")
                frm.btnExportToDatabase.PerformClick()
-               lstAfter.Add(Query(Path.Combine(strServer, "Demo.sqlite"), "SELECT * FROM [Projects]"))
+               ' "+ 0" reads the number as stored, not through the column's declared type.
+               lstAfter.Add(Query(Path.Combine(strServer, "Demo.sqlite"), "SELECT [Row Number], [Title], [Budget], [Progress] + 0 AS [Progress] FROM [Projects]"))
            End Sub, SignIn(), objTarget, Overwrite(DialogResult.Yes),
            New Answer("Incomplete information"), New Answer("Test connection failed!"), New Answer("Test connection succeeded!"),
            New Answer("Choose from Existing Databases", DialogResult.OK, Sub(f) actChoose(CType(f, frmDatabases).lvDatabases, CType(f, frmDatabases).cmdChoose)),
@@ -209,8 +210,9 @@ Public Class ExportTests
         Assert.Equal({"Row Number|Title"}.Concat(TITLES.Select(Function(s, i) i + 1 & "|" & s)), lstAfter(0))
         Assert.Equal({"Demo", "Projects"}, lstListed)
         Assert.Equal({"Demo|Projects"}, lstChosen)
-        ' Yes empties the table and starts the numbering again; the new field gets its column.
-        Assert.Equal({"Row Number|Title|Budget", "1|Website relaunch|12500.5", "2|Payroll upgrade|48000", "3|Office move|7300.25", "4|Security audit|9900", "5|Newsletter|"}, lstAfter(1))
+        ' Yes empties the table and starts the numbering again; the new fields get their columns,
+        ' a number in double precision (0.2, not 0.200000002980232).
+        Assert.Equal({"Row Number|Title|Budget|Progress", "1|Website relaunch|12500.5|0.75", "2|Payroll upgrade|48000|0.2", "3|Office move|7300.25|1", "4|Security audit|9900|0.5", "5|Newsletter||"}, lstAfter(1))
     End Sub
 
     <Fact>
@@ -299,6 +301,25 @@ Public Class ExportTests
         Assert.Contains(lstSeen(0), strDraft)
     End Sub
 
+    ''' <summary>
+    ''' The database refuses the rows (a NOT NULL column of an existing table and a list item
+    ''' without that value): the report is shown and the export is not said to be completed.
+    ''' </summary>
+    <Fact>
+    Public Sub WriteTheDatabaseRefusesIsNotReportedAsCompleted()
+        Dim strFolder = Folder("refused")
+        Query(Resolve(strFolder & "\Projects.accdb"), "CREATE TABLE [Projects] ([Row Number] INTEGER PRIMARY KEY AUTOINCREMENT, [Title] TEXT, [Budget] CURRENCY NOT NULL)")
+        Dim strWarning As String = ""
+        Dim objReport As New Answer("An unknown exception has occured", DialogResult.Cancel)
+        Ui(Sub()
+               Dim frm = OpenList("Projects", "Title", "Budget")
+               frm.btnExportToDatabase.PerformClick()
+               strWarning = frm.lblWarning.Text
+           End Sub, SignIn(), Target(Sub(f) f.txtFolder.Text = strFolder), Overwrite(DialogResult.Yes), objReport)
+        Assert.Contains("In Function: DB.fncUpdateDataInDBTable", objReport.Seen.Single())
+        Assert.DoesNotContain("Completed", strWarning)
+    End Sub
+
     <Fact>
     Public Sub CreateFieldsAddsOnlyTheTickedFieldsAndRowNumberNotYetThere()
         Dim strFile = Path.Combine(Folder("fields"), "Fields.accdb")
@@ -310,7 +331,10 @@ Public Class ExportTests
                strFullAccessFilePath = strFile
                Assert.True(CreateFields("T", tblColumns, Fields(("Title", Microsoft.SharePoint.Client.FieldType.Text, True), ("Budget", Microsoft.SharePoint.Client.FieldType.Currency, True),
                                                                ("Due.Date", Microsoft.SharePoint.Client.FieldType.DateTime, True), ("Progress", Microsoft.SharePoint.Client.FieldType.Number, False)), True))
-           End Sub)
+               ' A command the database refuses (the table is there already) is no success.
+               SQLDatabaseInfo = New tDBChoice With {.SDO_DB_Choice = enReportTo.ReportToAccess}
+               Assert.False(CreateTable(Fields(("Title", Microsoft.SharePoint.Client.FieldType.Text, True)), "T"))
+           End Sub, New Answer("already exists", DialogResult.Cancel))
         Assert.Equal({"Title|Budget|DueDate|Row Number"}, Query(strFile, "SELECT * FROM [T]"))
     End Sub
 
