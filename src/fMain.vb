@@ -1864,9 +1864,11 @@ Errorhandler:
 80:     strSiteURL = objSharePointList.ServerPath
 90:     strListName = objSharePointList.ListName
 100:    If strSiteURL = "" Then
+            blnProcessing = False
             Exit Sub
         End If
 110:    If strListName = "" Then
+            blnProcessing = False
             Exit Sub
         End If
 
@@ -1908,6 +1910,7 @@ Errorhandler:
 
 350:    Exit Sub
 Errorhandler:
+355:    blnProcessing = False
 360:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.cmdSave_Click")
     End Sub
 

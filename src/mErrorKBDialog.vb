@@ -21,6 +21,7 @@ Public Module mErrorKBDialog
 130:     .HTMLFromString(strKBURL)
 140:     .ShowDialog()
 150:  End With
+155:  frm.Dispose()
 L0:
 160:  Exit Sub
 L1:

@@ -84,6 +84,8 @@ ErrorHandler:
         Dim Key As String = "Software\PeldeNor\DBES"
         '40
         My.Computer.Registry.CurrentUser.DeleteSubKeyTree(Key)
+        '45
+        DeleteRootKey = True
         '50
         Exit Function
 ErrorHandler:
@@ -177,6 +179,7 @@ ErrorHandler:
                 End If
                 ' Set the value you wanted to set, return true to calling function 
                 objRegSubKey.SetValue(ValueName, Value)
+                objRegSubKey.Close()
                 WriteToRegistry = True
             End If
         Catch exc As Exception
@@ -219,6 +222,7 @@ ErrorHandler:
                 If Not rk Is Nothing Then
                     ' Retrieve the value 
                     strVal = rk.GetValue(ValueName)
+                    rk.Close()
                 End If
             Catch exc As Exception
                 ErrInfo = exc.Message
@@ -256,6 +260,7 @@ ErrorHandler:
 
         rk = ParentKey.OpenSubKey(Key)
         If Not rk Is Nothing Then
+            rk.Close()
             Return True
         Else
             Return False

@@ -32,7 +32,7 @@ Module modErrorHandling
         '80
         str = str + "<font face=""Arial"" size=""2""><b>Refer to this KB article for a possible fix:</b><br>"
         '90
-        str = str + "<i><a target=""_blank"" href=""" + strBody + """>" & strBody & "</a><i></font>"
+        str = str + "<i><a target=""_blank"" href=""" + strBody + """>" & strBody & "</a></i></font>"
         '100
         str = str + "</body>"
         '110
@@ -45,10 +45,12 @@ Module modErrorHandling
     ''' <summary>
     ''' Builds a plain-text report from the values passed in and shows it in a modal dialog, so the
     ''' caller waits until the dialog closes. Err is cleared before the report is built, so details
-    ''' of the original error must come in through the parameters.
+    ''' of the original error must come in through the parameters; only its Source is read first.
     ''' </summary>
     Public Sub subGlobalErrorHandler(ByVal strErrorDescription As String, ByVal intErrorNumber As Long, ByVal intErrorLine As Integer, ByVal strSubRoutine As String)
         Const strSource As String = "subGlobalErrorHandler"
+        ' Read before On Error, which clears the caller's error.
+        Dim strErrorSource As String = Err.Source
         '10
         '20
         On Error GoTo ErrorHandler
@@ -61,7 +63,7 @@ Module modErrorHandling
         '60
         strErrorMessageGlobal = strErrorMessageGlobal + "In Function: " + strSubRoutine + vbCrLf
         '70
-        strErrorMessageGlobal = strErrorMessageGlobal + "Source: " + Err.Source + vbCrLf
+        strErrorMessageGlobal = strErrorMessageGlobal + "Source: " + strErrorSource + vbCrLf
         '80
         strErrorMessageGlobal = strErrorMessageGlobal + "Exception Number: " & intErrorNumber & vbCrLf
         '90

@@ -116,6 +116,8 @@ Public Class FieldsTests
         Dim objSignIn = SignIn()
         Ui(Sub()
                Dim frm = Fresh()
+               ' Save before any list is open fails with the report, and later saves still run.
+               frm.cmdSave.PerformClick()
                OpenProjects(frm)
                ' Nothing ticked: nothing is written.
                frm.cmdSave.PerformClick()
@@ -138,7 +140,7 @@ Public Class FieldsTests
                Assert.True(frm.tlpRight.Visible)
                Assert.Equal({"Budget:Khaki", "Title:Khaki"}, Ticked(frm))
                AssertChosen(frm, 2)
-           End Sub, objSignIn, objFavorites)
+           End Sub, objSignIn, objFavorites, New Answer("In Function: fMain.cmdSave_Click", DialogResult.Cancel))
         Assert.Equal(1, objSignIn.Times)
     End Sub
 
