@@ -95,8 +95,9 @@ L3:
     ''' blnReadCredential is False (a retry with the credentials just entered, or a re-pointed URL);
     ''' otherwise it returns True without contacting the server. The Office 365 branch is also taken
     ''' whenever the URL test says so, whatever the mode. With that branch and a blank UserName,
-    ''' context is left as it was. Errors inside the branches do not reach the global handler: the
-    ''' error and its line go back through errObject and strLineNumber, and the result is False.
+    ''' no context is made and the attempt fails, so the caller asks for a sign-in. Errors inside
+    ''' the branches do not reach the global handler: the error and its line go back through
+    ''' errObject and strLineNumber, and the result is False.
     ''' </summary>
     Private Function AuthenticateCredential(Optional ByVal SiteURL As String = "", Optional ByVal blnReadCredential As Boolean = True, Optional ByRef errObject As ErrObject = Nothing, Optional ByRef strLineNumber As Integer = 0) As Boolean
 10:     On Error GoTo L1
@@ -117,6 +118,8 @@ L3:
 
 180:            If Trim(UserName) <> "" Then
 190:                context = mAccessToken.GetAccessTokenFromSharePointServer(UserName, strURL)
+                Else
+200:                Err.Raise(5)
                 End If
             ElseIf AuthenticationMode = SPAuthenticationMode.DefaultCredentials Then
 
@@ -889,7 +892,7 @@ L6:
     ''' first, each change is queued, and a single ExecuteQuery sends them all. Fields are found by
     ''' internal name or title. ExecuteActionAgain is always called with False here, so every
     ''' failure counts as a first one. With a non-blank UserName, any failure jumps to L5, which
-    ''' clears the error and returns False.
+    ''' clears the error and returns False; so does a batch of changes that the server refuses.
     ''' </summary>
     Public Function UpdateFieldSchemaOfListBatch(ByVal strList As String, ByVal dicFieldsToUpdate As Dictionary(Of String, SPFieldUpdate)) As Boolean
 10:     On Error GoTo L8
@@ -965,7 +968,7 @@ Tryagain2:
                                 Case FieldType.Note
 590:                                Dim strSchemaBody As String = ""
 600:                                If fieldUpdate.FullHTML Then
-610:                                    strSchemaBody = "<Field Name=*" & fieldUpdate.InternalName & "* DisplayName=*" & fieldUpdate.DisplayName & "* Type=*Note* RichText=*TRUE* RichTextMode=*FullHtml* RowOrdinal=*0* AppendOnly=*False* RestrictedMode=*TRUE* IsolateStyles=*TRUE* NumLines=*10* Required=*FALSE* />"
+610:                                    strSchemaBody = "<Field Name=*" & fieldUpdate.InternalName & "* DisplayName=*" & System.Security.SecurityElement.Escape(fieldUpdate.DisplayName) & "* Type=*Note* RichText=*TRUE* RichTextMode=*FullHtml* RowOrdinal=*0* AppendOnly=*False* RestrictedMode=*TRUE* IsolateStyles=*TRUE* NumLines=*10* Required=*FALSE* />"
                                     Else
 630:                                    Dim RichTextSegment As String = ""
 640:                                    If fieldUpdate.RichText = True Then
@@ -973,7 +976,7 @@ Tryagain2:
                                         Else
 670:                                        RichTextSegment = "RichText=*FALSE* "
                                         End If
-690:                                    strSchemaBody = "<Field Name=*" & fieldUpdate.InternalName & "* DisplayName=*" & fieldUpdate.DisplayName & "* Type=*Note* " & RichTextSegment & " RowOrdinal=*0* AppendOnly=*False* NumLines=*10* Required=*FALSE* />"
+690:                                    strSchemaBody = "<Field Name=*" & fieldUpdate.InternalName & "* DisplayName=*" & System.Security.SecurityElement.Escape(fieldUpdate.DisplayName) & "* Type=*Note* " & RichTextSegment & " RowOrdinal=*0* AppendOnly=*False* NumLines=*10* Required=*FALSE* />"
                                     End If
 710:                                oField.SchemaXml = Replace(strSchemaBody, "*", """")
 720:                                oField.Update()
@@ -1001,6 +1004,7 @@ Tryagain2:
                     Next
                 End If
 900:            context.ExecuteQuery()
+910:            If Err.Number <> 0 Then GoTo L5
                 Return blnProceed
             Else
 920:            If Trim(UserName) = "" Then

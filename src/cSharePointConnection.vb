@@ -96,6 +96,7 @@ L0:
 
         If blnAuthenticated Then
 
+            objCSOM.SetSiteURL(ServerPath)
             objLists = objCSOM.GetListCollection(blnSuccess, FilterListName)
 
             ' When the collection could not be read, the result is an empty dictionary, not

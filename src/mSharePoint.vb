@@ -442,9 +442,10 @@ L0:
         '<Default>Overdue</Default>
         If UBound(VarList.ToArray) = -1 Then
         Else
-            ' The default is always the first list item as given, even though blank items are left
-            ' out of CHOICES. An empty list produces a field with no Default and no CHOICES.
-            strChoicesXML = strChoicesXML & "<Default>" & VarList(0) & "</Default>" & "<CHOICES>"
+            ' The default is always the first list item, encoded as the choices are, even though
+            ' blank items are left out of CHOICES. An empty list produces a field with no Default
+            ' and no CHOICES.
+            strChoicesXML = strChoicesXML & "<Default>" & fncHTMLEncode(VarList(0)) & "</Default>" & "<CHOICES>"
             Dim strPossibleValue As String
             For Each strPossibleValue In VarList
                 If Trim(strPossibleValue) = "" Then
@@ -506,6 +507,7 @@ L0:
 
         Exit Function
 L0:
+        If Not fStream Is Nothing Then fStream.Close()
         MsgBox("File error: " & Err.Description)
     End Function
 
@@ -875,13 +877,13 @@ L0:
         Dim current As Char
         For i As Integer = 0 To Content.Length - 1
             current = Content(i)
-            ' Keeps only XML 1.0 characters. Each Char is a single UTF-16 unit, so surrogate
-            ' halves (D800 to DFFF) fall outside every range and are dropped. Characters above
-            ' U+FFFF, such as emoji, are therefore removed, and the last range never matches a
-            ' single Char. Null or empty input returns an empty string.
+            ' Keeps only XML 1.0 characters. Each Char is a single UTF-16 unit, so a character
+            ' above U+FFFF, such as an emoji, is kept as its two surrogate halves (D800 to DFFF)
+            ' when they stand as a pair; a lone half is dropped. Null or empty input returns an
+            ' empty string.
             If (AscW(current) = &H9) OrElse (AscW(current) = &HA) OrElse (AscW(current) = &HD) OrElse _
             ((AscW(current) >= &H20) AndAlso (AscW(current) <= &HD7FF)) OrElse ((AscW(current) >= &HE000) AndAlso (AscW(current) <= &HFFFD)) OrElse _
-            ((AscW(current) >= &H10000) AndAlso (AscW(current) <= &H10FFFF)) Then
+            Char.IsSurrogatePair(Content, i) OrElse (i > 0 AndAlso Char.IsSurrogatePair(Content, i - 1)) Then
                 result.Append(current)
             End If
         Next
