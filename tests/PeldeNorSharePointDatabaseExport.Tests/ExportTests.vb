@@ -23,16 +23,6 @@ Public Class ExportTests
         Return StartTests.StartProgram()
     End Function
 
-    Private Shared Function SignIn() As Answer
-        Return New Answer("Connect to", DialogResult.OK, Sub(f)
-                                                             Dim frmLogin As login = CType(f, login)
-                                                             frmLogin.cbModes.SelectedIndex = 3
-                                                             frmLogin.UsernameTextBox.Text = "spuser"
-                                                             frmLogin.PasswordTextBox.Text = "Passw0rd!"
-                                                             frmLogin.cmdOK.PerformClick()
-                                                         End Sub)
-    End Function
-
     ''' <summary>Loads the sample site, clicks the list in the tree and ticks the fields' include boxes.</summary>
     Private Shared Function OpenList(ByVal strList As String, ParamArray strCaptions() As String) As fMain
         Dim frm = Fresh()
@@ -148,7 +138,7 @@ Public Class ExportTests
                    frm.btnExportToDatabase.PerformClick()
                    lstAfter.Add(Query(strFile, "SELECT [Title] FROM [Projects] ORDER BY [Row Number]").Skip(1).ToArray())
                Next
-           End Sub, SignIn(), Target(Sub(f) f.txtFolder.Text = strFolder), objOverwrite)
+           End Sub, FieldsTests.SignIn(), Target(Sub(f) f.txtFolder.Text = strFolder), objOverwrite)
         ' One column per field, in the form its kind takes: lookup and user as their text, several
         ' choices joined with ";", a URL as its address; nothing as NULL.
         Assert.Equal({"Row Number|Active|Budget|Department|Description|Manager|Progress|StartDate|Status|Tags|Title|Website",
@@ -203,7 +193,7 @@ Public Class ExportTests
                frm.btnExportToDatabase.PerformClick()
                ' "+ 0" reads the number as stored, not through the column's declared type.
                lstAfter.Add(Query(Path.Combine(strServer, "Demo.sqlite"), "SELECT [Row Number], [Title], [Budget], [Progress] + 0 AS [Progress] FROM [Projects]"))
-           End Sub, SignIn(), objTarget, Overwrite(DialogResult.Yes),
+           End Sub, FieldsTests.SignIn(), objTarget, Overwrite(DialogResult.Yes),
            New Answer("Incomplete information"), New Answer("Test connection failed!"), New Answer("Test connection succeeded!"),
            New Answer("Choose from Existing Databases", DialogResult.OK, Sub(f) actChoose(CType(f, frmDatabases).lvDatabases, CType(f, frmDatabases).cmdChoose)),
            New Answer("Choose from Existing Tables", DialogResult.OK, Sub(f) actChoose(CType(f, frmTables).lvTables, CType(f, frmTables).cmdChoose)))
@@ -224,7 +214,7 @@ Public Class ExportTests
                Dim frm = OpenList("Projects", "Title")
                frm.btnExportToDatabase.PerformClick()
                strWarning = frm.lblWarning.Text
-           End Sub, SignIn(), Target(Sub(f)
+           End Sub, FieldsTests.SignIn(), Target(Sub(f)
                                          f.tcTarget.SelectedIndex = enReportTo.ReportToAzure
                                          f.txtServerAzure.Text = "az1"
                                          f.txtUserNameAzure.Text = "admin"
@@ -253,7 +243,7 @@ Public Class ExportTests
                Dim blnWritten As Boolean
                Assert.True(subFillDataToDB(dicItems, Fields(("Title", Microsoft.SharePoint.Client.FieldType.Text, True)), New AMTWebEditNET.ProgBarPlus, New Label, "Tasks", blnWritten))
                Assert.True(blnWritten)
-           End Sub, SignIn())
+           End Sub, FieldsTests.SignIn())
         Assert.Equal({"name", "Old", "Tasks"}, Query(Resolve(strFile), "SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite%' ORDER BY name"))
         Assert.Equal({"n|first|last|title", "5200|1|5200|Title 5200"}, Query(Resolve(strFile), "SELECT COUNT(*) AS n, MIN([Row Number]) AS first, MAX([Row Number]) AS last, (SELECT [Title] FROM [Tasks] WHERE [Row Number] = 5200) AS title FROM [Tasks]"))
     End Sub
@@ -291,7 +281,7 @@ Public Class ExportTests
                    frm.btnExportToDatabase.PerformClick()
                    Pump()
                    lstSeen.Add("Takes clicks: " & objIsEnabled.Invoke(Nothing, {frm.Handle}))
-               End Sub, SignIn(), Target(Sub(f) f.txtFolder.Text = "/proc"), objReport)
+               End Sub, FieldsTests.SignIn(), Target(Sub(f) f.txtFolder.Text = "/proc"), objReport)
         Next
         Assert.Contains("At Line: 110" & vbCrLf & "In Function: ExecuteCreateSQLs", lstSeen(0))
         Assert.Equal({"450", "225", "Takes clicks: True"}, lstSeen.Skip(1).Take(3))
@@ -315,7 +305,7 @@ Public Class ExportTests
                Dim frm = OpenList("Projects", "Title", "Budget")
                frm.btnExportToDatabase.PerformClick()
                strWarning = frm.lblWarning.Text
-           End Sub, SignIn(), Target(Sub(f) f.txtFolder.Text = strFolder), Overwrite(DialogResult.Yes), objReport)
+           End Sub, FieldsTests.SignIn(), Target(Sub(f) f.txtFolder.Text = strFolder), Overwrite(DialogResult.Yes), objReport)
         Assert.Contains("In Function: DB.fncUpdateDataInDBTable", objReport.Seen.Single())
         Assert.DoesNotContain("Completed", strWarning)
     End Sub

@@ -16,8 +16,8 @@ Public Class FieldsTests
         Return StartTests.StartProgram()
     End Function
 
-    ''' <summary>The login dialog answered with the NTLM account.</summary>
-    Private Shared Function SignIn() As Answer
+    ''' <summary>The login dialog answered with the NTLM account (the export tests use it too).</summary>
+    Friend Shared Function SignIn() As Answer
         Return New Answer("Connect to", DialogResult.OK, Sub(f)
                                                              Dim frmLogin As login = CType(f, login)
                                                              frmLogin.cbModes.SelectedIndex = 3
