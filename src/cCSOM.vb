@@ -37,8 +37,8 @@ Public Class cCSOM
     Public Function Authenticate(ByVal strSPSiteURL As String) As Boolean
 10:     On Error GoTo L3
 20:     Dim blnAuthenticate As Boolean = True
-30:     Dim intAuthenticate As Integer = 0
-40:     Dim blnproceed As Boolean = True
+30:     Dim intLineNumber As Integer = 0
+40:     Dim blnReadCredential As Boolean = True
 50:     Dim tErr As ErrObject = Nothing
         ' Stored before the empty check, so an empty URL still replaces the previous one and
         ' returns False.
@@ -48,17 +48,17 @@ Public Class cCSOM
 ' Repeated for as long as ExecuteActionAgain returns True. For credential errors that means until
 ' the user cancels the login dialog.
 TryAgain:
-70:         blnAuthenticate = AuthenticateCredential(, blnproceed, tErr, intAuthenticate)
+70:         blnAuthenticate = AuthenticateCredential(, blnReadCredential, tErr, intLineNumber)
 80:         If blnAuthenticate = True Then
                 ' Only a successful attempt reaches L1. A failure that is not retried falls
                 ' through to L2 with blnAuthenticate False.
                 GoTo L1
             Else
 90:             If Not tErr Is Nothing Then
-100:                Dim errDesc As String = tErr.Description & " (AuthenticateCredential = " & intAuthenticate & ")"
+100:                Dim errDesc As String = tErr.Description & " (AuthenticateCredential = " & intLineNumber & ")"
 110:                Dim csomErrType As mSharePoint.CSOMErrorType = mSharePoint.GetErrorType(tErr)
 120:                If ExecuteActionAgain(csomErrType, errDesc) = True Then
-130:                    blnproceed = False
+130:                    blnReadCredential = False
 140:                    Err.Clear()
 150:                    tErr = Nothing
 160:                    GoTo TryAgain
@@ -69,13 +69,13 @@ TryAgain:
 190:        tErr = Nothing
 200:        Err.Clear()
 210:        GoTo L2
-' blnproceed is False only after at least one retry, so credentials that were only read from
+' blnReadCredential is False only after at least one retry, so credentials that were only read from
 ' storage are not written back.
 L1:
 
 230:        On Error GoTo L3
 
-280:        If blnproceed = False Then
+280:        If blnReadCredential = False Then
 290:            SaveCredential(Url)
             End If
 L2:
@@ -97,9 +97,9 @@ L3:
     ''' whenever the URL test says so, whatever the mode. With that branch and a blank UserName,
     ''' no context is made and the attempt fails, so the caller asks for a sign-in. Errors inside
     ''' the branches do not reach the global handler: the error and its line go back through
-    ''' errObject and strLineNumber, and the result is False.
+    ''' errObject and intLineNumber, and the result is False.
     ''' </summary>
-    Private Function AuthenticateCredential(Optional ByVal SiteURL As String = "", Optional ByVal blnReadCredential As Boolean = True, Optional ByRef errObject As ErrObject = Nothing, Optional ByRef strLineNumber As Integer = 0) As Boolean
+    Private Function AuthenticateCredential(Optional ByVal SiteURL As String = "", Optional ByVal blnReadCredential As Boolean = True, Optional ByRef errObject As ErrObject = Nothing, Optional ByRef intLineNumber As Integer = 0) As Boolean
 10:     On Error GoTo L1
 20:     Dim strURL As String = ""
 30:     Dim blnProceed As Boolean = True
@@ -140,7 +140,7 @@ L3:
                 End If
             End If
 410:        If Err.Number <> 0 Then
-420:            strLineNumber = Erl()
+420:            intLineNumber = Erl()
 430:            errObject = Err
 440:            blnProceed = False
             End If
@@ -368,7 +368,7 @@ L0:
 
     ''' <summary>
     ''' Adds lists to dicLists keyed by the lowercase Url plus the default view path. With
-    ''' intListType 0, 100 or 107 every list is accepted; any other value accepts only lists whose
+    ''' intListType 0, GenericList or Tasks every list is accepted; any other value accepts only lists whose
     ''' BaseTemplate equals it. Document libraries and template 112 are always excluded. A list
     ''' whose key is already present is skipped, so the first one wins.
     ''' </summary>
@@ -387,7 +387,7 @@ L0:
                 Else
 140:                blnAcceptedList = False
                 End If
-160:            If intListType = 0 Or intListType = 100 Or intListType = 107 Then
+160:            If intListType = 0 Or intListType = enCreateListType.GenericList Or intListType = enCreateListType.Tasks Then
 170:                blnAcceptedList = True
                 End If
 190:            If objlist.BaseType = BaseType.DocumentLibrary Or objlist.BaseTemplate = 112 Then
@@ -771,7 +771,7 @@ L6:
 530:        Dim response As IEnumerable(Of ListItem) = Nothing
 540:        response = context.LoadQuery(collListItems.Include(includeExpressions))
 
-550:        context.Load(collListItems, Function(items1) items1.ListItemCollectionPosition)
+550:        context.Load(collListItems, Function(objItems) objItems.ListItemCollectionPosition)
 
 560:        context.ExecuteQuery()
 
@@ -898,7 +898,6 @@ L6:
 10:     On Error GoTo L8
 20:     Dim blnSavedCredential As Boolean = False
 TryAgain:
-Tryagain2:
 30:     Dim oField As Microsoft.SharePoint.Client.Field = Nothing
 40:     Dim fieldUpdate As SPFieldUpdate
         While True
@@ -1264,11 +1263,11 @@ L10:
     Public Function GetSharePointUserFromEmail(ByVal UserEmail As String) As Microsoft.SharePoint.Client.Utilities.PrincipalInfo
 10:     On Error GoTo L1
 20:     Dim oPrincipalUser As Microsoft.SharePoint.Client.Utilities.PrincipalInfo = Nothing
-30:     Dim opp As ClientResult(Of PrincipalInfo) = Utility.ResolvePrincipal(context, context.Web, UserEmail, PrincipalType.User, PrincipalSource.All, Nothing, True)
+30:     Dim oPrincipalResult As ClientResult(Of PrincipalInfo) = Utility.ResolvePrincipal(context, context.Web, UserEmail, PrincipalType.User, PrincipalSource.All, Nothing, True)
 
 40:     On Error Resume Next
 50:     context.ExecuteQuery()
-60:     oPrincipalUser = opp.Value
+60:     oPrincipalUser = oPrincipalResult.Value
         Err.Clear()
 70:     Return oPrincipalUser
 L1:
