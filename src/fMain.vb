@@ -37,7 +37,7 @@ Public Class fMain
     ''' SelectedValueChanged, and DoEvents lets clicks through, so while this is True a second load
     ''' returns at once.
     ''' </summary>
-    Private blnAlreadyLoaded As Boolean = False
+    Private blnLoading As Boolean = False
     ''' <summary>
     ''' Set while ExpandSite runs. Expanding child nodes raises BeforeExpand again, and this stops
     ''' that from recursing.
@@ -83,7 +83,7 @@ ErrHandler:
     ''' <summary>
     ''' Connects to the URL in txtURL and builds the site tree, or loads the list directly when the
     ''' URL names one. Returns True only when GetWebSite succeeds. Every path that gets past the
-    ''' guards must clear blnAlreadyLoaded and re-enable the controls, or the form stays locked.
+    ''' guards must clear blnLoading and re-enable the controls, or the form stays locked.
     ''' </summary>
     Private Function LoadOLAPCube() As Boolean
 
@@ -96,7 +96,7 @@ ErrHandler:
 20:     If Trim(txtURL.Text) = "" Then
             Exit Function
         End If
-30:     If blnAlreadyLoaded Then
+30:     If blnLoading Then
             Exit Function
         End If
         lblWarning.Text = ""
@@ -109,17 +109,17 @@ ErrHandler:
 90:     lblPurchaseLicense.Enabled = False
 100:    lblProductPage.Enabled = False
 110:    pb.Visible = True
-120:    blnAlreadyLoaded = True
+120:    blnLoading = True
 
 140:    Dim objSites As Dictionary(Of String, cField) = Nothing
 150:    Dim objLists As Dictionary(Of String, cField) = Nothing
 
         Dim strNewURL As String = ""
 160:
-170:    Dim strSiteURLIgnored As String = ""
+170:    Dim strListSiteURL As String = ""
 180:
 190:
-200:    Dim objSPField As cField
+200:    Dim objSPSite As cField
         Dim objSPList As cField
 
 210:    Dim objSubSiteNode As TreeNode = Nothing
@@ -196,26 +196,26 @@ NavigateCompleted:
 610:                    pFields.Visible = True
 620:                    lblProgressMain.Text = "Please wait... retrieving sites and lists"
 
-630:                    For Each objSPField In objSites.Values
+630:                    For Each objSPSite In objSites.Values
 640:                        Application.DoEvents()
 650:                        lngIDCount += 1
 660:                        On Error GoTo ErrHandler
 
-670:                        Dim strParentURL As String = GetParentSiteURL(objSPField.sURL)
+670:                        Dim strParentURL As String = GetParentSiteURL(objSPSite.sURL)
 680:                        Dim objTreeNode() As TreeNode = tvSites.Nodes.Find(strParentURL, True)
 
 690:                        If objTreeNode.Length > 0 Then
 700:                            Dim objNode As TreeNode = objTreeNode(0)
 
-710:                            objSubSiteNode = objNode.Nodes.Add(objSPField.sURL, objSPField.sName & " (" & LCase(objSPField.sURL) & ")", "site")
+710:                            objSubSiteNode = objNode.Nodes.Add(objSPSite.sURL, objSPSite.sName & " (" & LCase(objSPSite.sURL) & ")", "site")
 
-720:                            objSubSiteNode.Tag = objSPField.sURL
+720:                            objSubSiteNode.Tag = objSPSite.sURL
 730:
                         Else
-740:                            If Not (tvSites.Nodes.ContainsKey(objSPField.sURL)) Then
-750:                                objSubSiteNode = tvSites.Nodes.Add(objSPField.sURL, objSPField.sName & " (" & LCase(objSPField.sURL) & ")", "site")
+740:                            If Not (tvSites.Nodes.ContainsKey(objSPSite.sURL)) Then
+750:                                objSubSiteNode = tvSites.Nodes.Add(objSPSite.sURL, objSPSite.sName & " (" & LCase(objSPSite.sURL) & ")", "site")
 
-760:                                objSubSiteNode.Tag = objSPField.sURL
+760:                                objSubSiteNode.Tag = objSPSite.sURL
 770:
                             End If
 780:
@@ -238,9 +238,9 @@ NavigateCompleted:
 890:                                            objListNode.Tag = objSPList.GUID
 900:                                            objListNode.ImageKey = GetSharePointListTypeIcon(objSPList.ListType)
 
-910:                                            strSiteURLIgnored = GetSiteURLAndListName(objSPList.sURL, "")
+910:                                            strListSiteURL = GetSiteURLAndListName(objSPList.sURL, "")
                                             'Now check if the site or list is directly specified in the URL, if so then simulate clicking of treeview
-920:                                            If LCase(Trim(fncClearEndSlash(txtURL.Text))) = LCase(fncClearEndSlash(strSiteURLIgnored)) Then
+920:                                            If LCase(Trim(fncClearEndSlash(txtURL.Text))) = LCase(fncClearEndSlash(strListSiteURL)) Then
 930:                                                If LCase(objSPList.sName) = LCase(strListName) Then
 940:                                                    tvSites.SelectedNode = objListNode
 
@@ -318,10 +318,10 @@ EndOfHere:
         End If
 1360:   objLists = Nothing
 
-1370:   objSPField = Nothing
+1370:   objSPSite = Nothing
 1380:   objSPList = Nothing
 
-1390:   blnAlreadyLoaded = False
+1390:   blnLoading = False
 1400:   pb.Visible = False
 
 1410:   cmdLoadURL.Enabled = True
@@ -336,7 +336,7 @@ EndOfHere:
 
 ' Unlocks the form and clears the guard so the user can retry after an error.
 ErrHandler:
-        blnAlreadyLoaded = False
+        blnLoading = False
 
 1500:   cmdLoadURL.Enabled = True
 1510:   cmdFavorites.Enabled = True
@@ -565,9 +565,7 @@ Errorhandler:
         Dim varData As Object
         Dim vVar As Object
 
-        ' This value is RegistryHive.CurrentUser. WriteToRegistry uses the named constant, so
-        ' reads and writes go to the same key.
-        HK = -2147483647 'CURRENT USER
+        HK = Microsoft.Win32.RegistryHive.CurrentUser
         strPath = "Software\PeldeNor\DBES"
         strKey = "URLsList"
 
@@ -613,7 +611,7 @@ Errorhandler:
         Dim blnAvailable As Boolean
         Dim lngCount As Integer
 
-        HK = -2147483647 'CURRENT USER
+        HK = Microsoft.Win32.RegistryHive.CurrentUser
         strPath = "Software\PeldeNor\DBES"
         strKey = "URLsList"
 
@@ -730,13 +728,13 @@ Errorhandler:
 
     ''' <summary>
     ''' Loads the fields of strListName on strSiteURL into the grid. Returns True only when the
-    ''' connection is authenticated, GetListFields sets blnTurnOffProcessDate, and the list has at
+    ''' connection is authenticated, GetListFields sets blnProceed, and the list has at
     ''' least one field. Otherwise the "please wait" panel stays in place of the grid.
     ''' </summary>
     Private Function LoadSPList(Optional ByVal strListImageKey As String = "list") As Boolean
 10:     LoadSPList = False
 
-20:     Dim blnTurnOffProcessDate As Boolean = False
+20:     Dim blnProceed As Boolean = False
 
 30:     On Error GoTo Errorhandler
 
@@ -769,9 +767,9 @@ Errorhandler:
 150:    If objSharePointList.blnAuthenticated Then
 160:        chkAll.Checked = False
 
-170:        objListFields = objSharePointList.GetListFields(blnTurnOffProcessDate)
+170:        objListFields = objSharePointList.GetListFields(blnProceed)
 
-180:        If blnTurnOffProcessDate Then
+180:        If blnProceed Then
 
 190:            If objListFields.dicList.Count > 0 Then
 200:                sb.Items("List").Text = strListName
@@ -887,15 +885,15 @@ Errorhandler:
 10:     On Error GoTo Errorhandler
 
 20:     Dim lngCount As Integer
-30:     Dim obj As Object
+30:     Dim varChecked As Object
         Dim C As Integer
         lngCount = 0
 
 40:     With fps.ActiveSheet
 50:         If .NonEmptyRowCount > 0 Then
 60:             For C = 0 To .NonEmptyRowCount - 1
-70:                 obj = fNZ(.GetText(C, 3), VariantType.Boolean, False)
-80:                 If obj = True Then
+70:                 varChecked = fNZ(.GetText(C, 3), VariantType.Boolean, False)
+80:                 If varChecked = True Then
 90:                     lngCount = lngCount + 1
 100:
                     End If
@@ -1025,22 +1023,22 @@ Errorhandler:
     ''' list node is always a child of a site node, and the site URL comes from the parent's Tag. An
     ''' empty parent Tag keeps the previous strSiteURL.
     ''' </summary>
-    Private Sub NodeClick(ByVal e As TreeNode)
+    Private Sub NodeClick(ByVal objNode As TreeNode)
 10:     On Error GoTo Errorhandler
 
 20:     Dim strParentURL As String = ""
 
-30:     objChosenTreeNode = e
-40:     If Strings.Left(e.Tag, 1) <> "{" Then
-50:         ChosenSiteParentURL = e.Tag
+30:     objChosenTreeNode = objNode
+40:     If Strings.Left(objNode.Tag, 1) <> "{" Then
+50:         ChosenSiteParentURL = objNode.Tag
 60:         strListName = ""
 70:         strSiteURL = ""
 80:         strListGUID = ""
 90:
         Else
-100:        strListName = StripBracketsFromListName(e.Text)
+100:        strListName = StripBracketsFromListName(objNode.Text)
 
-110:        strParentURL = e.Parent.Tag
+110:        strParentURL = objNode.Parent.Tag
 120:        ChosenSiteParentURL = strParentURL
 
 130:        If strParentURL <> "" Then
@@ -1048,15 +1046,15 @@ Errorhandler:
 150:
             End If
 
-160:        strListGUID = e.Tag
-170:        LoadSPList(e.ImageKey)
+160:        strListGUID = objNode.Tag
+170:        LoadSPList(objNode.ImageKey)
 
 190:        tbFPS.Visible = True
 200:        tbFPS.Refresh()
 210:
         End If
 
-220:    e.SelectedImageKey = e.ImageKey
+220:    objNode.SelectedImageKey = objNode.ImageKey
 
 230:    Exit Sub
 
@@ -1139,7 +1137,7 @@ Errorhandler:
 
     ''' <summary>
     ''' Fetches every item of the current list for ViewFields. Items are keyed "1", "2" and so on in
-    ''' fetch order. The result is an empty dictionary when there is no connection, no GUID flag or
+    ''' fetch order. The result is an empty dictionary when there is no connection, no proceed flag or
     ''' no items, and Nothing after an error.
     ''' </summary>
     Private Function fncReturnAllDataFromList(ByVal ViewFields As System.Collections.Generic.List(Of String), ByVal strQueryXML As String) As Dictionary(Of String, cData)
@@ -1148,24 +1146,24 @@ Errorhandler:
 30:     Dim objAllData As Dictionary(Of String, cData) = New Dictionary(Of String, cData)
 
 40:     Dim lngCount As Integer
-50:     Dim blnHasGUID As Boolean
-60:     Dim blnSafeForUpdate As Boolean
+50:     Dim blnProceed As Boolean
+60:     Dim blnFurtherQueryAction As Boolean
 70:
 
 110:    If Not (objSharePointList Is Nothing) Then
-120:        objAllItems = objSharePointList.GetListItems2(ViewFields, strQueryXML, blnHasGUID, blnSafeForUpdate, False)
+120:        objAllItems = objSharePointList.GetListItems2(ViewFields, strQueryXML, blnProceed, blnFurtherQueryAction, False)
 
-130:        If blnHasGUID Then
+130:        If blnProceed Then
 140:            If Not (objAllItems Is Nothing) Then
 150:                If objAllItems.Count > 0 Then
 
 160:                    Dim objSingleData As cData
 
                         ' lngCount is converted to a String key, so keys never repeat.
-                        For Each objSPField In objAllItems
+                        For Each objListItem In objAllItems
 170:                        lngCount = lngCount + 1
 180:                        objSingleData = New cData
-190:                        objSingleData.FromSharePointListItem(objSPField, objListFields)
+190:                        objSingleData.FromSharePointListItem(objListItem, objListFields)
 200:                        If Not (objAllData.ContainsKey(lngCount)) Then
 210:                            objAllData.Add(lngCount, objSingleData)
 220:
@@ -1249,18 +1247,18 @@ Errorhandler:
 330:    objChosenFields.FromArray(arrData, objListFields)
 
         'Go through the chosen fields to create SQL Query
-340:    Dim arr As New List(Of String)
+340:    Dim objViewFields As New List(Of String)
 
 350:    If objChosenFields.dicList.Count > 0 Then
 360:        For Each objField In objChosenFields.dicList.Values
-370:            arr.Add(objField.Name)
+370:            objViewFields.Add(objField.Name)
 380:
             Next
 390:
         Else
 400:        lblWarning.Text = "You need to include a few fields to continue!"
 410:        lblWarning.Visible = True
-420:        GoTo Jump
+420:        GoTo CleanUp
 440:
         End If
 
@@ -1303,17 +1301,17 @@ RETRY:
 
 640:        Dim blnSuccess As Boolean
 650:
-660:        Dim arrGathered As New Dictionary(Of String, cData)
+660:        Dim objAllData As New Dictionary(Of String, cData)
 
 670:        Dim strCAMLQuery As String = GetAllItemQueryCAML()
 
-680:        arrGathered = fncReturnAllDataFromList(arr, strCAMLQuery)
+680:        objAllData = fncReturnAllDataFromList(objViewFields, strCAMLQuery)
 
 690:        lngCount = 0
 
-700:        blnSuccess = subFillDataToDB(arrGathered, objChosenFields, pb, lblProgressMain, strTableName, blnAllExported)
+700:        blnSuccess = fncFillDataToDB(objAllData, objChosenFields, pb, lblProgressMain, strTableName, blnAllExported)
 
-710:        arrGathered.Clear()
+710:        objAllData.Clear()
 
 720:        If blnAllExported Then
 730:            If SQLDatabaseInfo.SDO_DB_Choice = enReportTo.ReportToAccess Then
@@ -1354,7 +1352,7 @@ RETRY:
 950:    objNewMTMDB.Close()
 960:    Err.Clear()
 ' The no-fields case jumps here, skipping Close because no dialog was created.
-Jump:
+CleanUp:
 
 970:    pb.Visible = False
 
@@ -1401,8 +1399,7 @@ Errorhandler:
         Dim arrVar As Object
         Dim blnAvailable As Boolean
 
-        ' RegistryHive.CurrentUser, the same hive WriteToRegistry uses below.
-        HK = -2147483647 'CURRENT USER
+        HK = Microsoft.Win32.RegistryHive.CurrentUser
         strPath = "Software\PeldeNor\DBES"
         strKey = "Favorites"
 
@@ -1484,7 +1481,7 @@ Errorhandler:
 40:         strListName = fFavorites.strListName
 50:         strListGUID = fFavorites.strListGUID
 
-            ' blnAlreadyLoaded must be set before txtURL.Text changes, because that change can
+            ' blnLoading must be set before txtURL.Text changes, because that change can
             ' raise SelectedValueChanged and start LoadOLAPCube.
             lblWarning.Text = ""
 
@@ -1500,7 +1497,7 @@ Errorhandler:
 130:            cmdFavorites.Enabled = False
 140:            menuHelp.Enabled = False
 150:            txtURL.Enabled = False
-160:            blnAlreadyLoaded = True
+160:            blnLoading = True
 
 170:            splitMain.Panel1Collapsed = True
 
@@ -1529,7 +1526,7 @@ Errorhandler:
 360:
             End If
 
-370:        blnAlreadyLoaded = False
+370:        blnLoading = False
 380:        cmdLoadURL.Enabled = True
 390:        cmdFavorites.Enabled = True
 400:        menuHelp.Enabled = True
@@ -1542,7 +1539,7 @@ Errorhandler:
 430:    Exit Sub
 
 Errorhandler:
-440:    blnAlreadyLoaded = False
+440:    blnLoading = False
 450:    cmdLoadURL.Enabled = True
 460:    cmdFavorites.Enabled = True
 470:    menuHelp.Enabled = True
@@ -1555,21 +1552,21 @@ Errorhandler:
     ''' Returns the hidden SharePoint name (column 2) of the first row whose caption matches
     ''' exactly, case included. Returns Nothing when no row matches.
     ''' </summary>
-    Public Function GetSharepointFieldNameFromCaption(ByVal strSPField As String) As String
+    Public Function GetSharepointFieldNameFromCaption(ByVal strCaption As String) As String
 10:     On Error GoTo Errorhandler
 
 20:     If fps.ActiveSheet.RowCount > 0 Then
             Dim C As Long
-            Dim objSP As Object
-            Dim objSPF As Object
+            Dim varSPName As Object
+            Dim varCaption As Object
 
 30:         For C = 0 To fps.ActiveSheet.RowCount - 1
-                objSPF = Nothing
-40:             objSPF = fps.ActiveSheet.GetText(C, 0)
-50:             If CStr(objSPF) = strSPField Then
-                    objSP = Nothing
-60:                 objSP = fps.ActiveSheet.GetText(C, 2)
-70:                 GetSharepointFieldNameFromCaption = CStr(objSP)
+                varCaption = Nothing
+40:             varCaption = fps.ActiveSheet.GetText(C, 0)
+50:             If CStr(varCaption) = strCaption Then
+                    varSPName = Nothing
+60:                 varSPName = fps.ActiveSheet.GetText(C, 2)
+70:                 GetSharepointFieldNameFromCaption = CStr(varSPName)
 80:                 Exit For
                 End If
 100:
@@ -1590,16 +1587,16 @@ Errorhandler:
 
 20:     If fps.ActiveSheet.RowCount > 0 Then
             Dim C As Long
-            Dim objSP As Object
-            Dim objSPF As Object
+            Dim varSPName As Object
+            Dim varCaption As Object
 
 30:         For C = 0 To fps.ActiveSheet.RowCount - 1
-                objSP = Nothing
-40:             objSP = fps.ActiveSheet.GetText(C, 2)
-50:             If CStr(objSP) = strSPFieldName Then
-                    objSPF = Nothing
-60:                 objSPF = fps.ActiveSheet.GetText(C, 0)
-70:                 GetSharepointFieldCaptionFromName = CStr(objSPF)
+                varSPName = Nothing
+40:             varSPName = fps.ActiveSheet.GetText(C, 2)
+50:             If CStr(varSPName) = strSPFieldName Then
+                    varCaption = Nothing
+60:                 varCaption = fps.ActiveSheet.GetText(C, 0)
+70:                 GetSharepointFieldCaptionFromName = CStr(varCaption)
 80:                 Exit For
                 End If
 100:
@@ -1619,14 +1616,14 @@ Errorhandler:
 10:     On Error GoTo Errorhandler
 
 20:     If fps.ActiveSheet.RowCount > 0 Then
-            Dim objSP As Object
+            Dim varCaption As Object
             Dim C As Long
 
 30:         For C = 0 To fps.ActiveSheet.RowCount - 1
-                objSP = Nothing
-40:             objSP = fps.ActiveSheet.GetText(C, 0)
+                varCaption = Nothing
+40:             varCaption = fps.ActiveSheet.GetText(C, 0)
 
-50:             If UCase(CStr(objSP)) = UCase(strFieldName) Then
+50:             If UCase(CStr(varCaption)) = UCase(strFieldName) Then
 60:                 CustomFieldAlreadyExist = True
 70:                 Exit Function
                 End If
@@ -1711,11 +1708,11 @@ Errorhandler:
 50:
 60:
 70:
-80:     Dim objSPField As cField
+80:     Dim objSPSite As cField
         Dim objSPList As cField
 
 90:     Dim objSubSiteNode As TreeNode = Nothing
-100:    Dim strNewURL As String = ""
+100:    Dim strListSiteURL As String = ""
 110:    Dim objListNode As TreeNode = Nothing
 120:
 130:    Dim strSiteURL As String = objSiteNode.Tag
@@ -1743,12 +1740,11 @@ Errorhandler:
 320:                                objListNode.ImageKey = GetSharePointListTypeIcon(objSPList.ListType)
 
                                     'Now check if the site or list is directly specified in the URL, if so then simulate clicking of treeview
-330:                                Dim strNewSiteURL As String = objSPList.sURL
 
                                     ' A list is selected automatically only when its site URL
                                     ' equals the text in txtURL and its name matches strListName.
-                                    strNewURL = GetSiteURLAndListName(strNewSiteURL, "")
-340:                                If LCase(Trim(txtURL.Text)) = LCase(fncClearEndSlash(strNewURL)) Then
+330:                                strListSiteURL = GetSiteURLAndListName(objSPList.sURL, "")
+340:                                If LCase(Trim(txtURL.Text)) = LCase(fncClearEndSlash(strListSiteURL)) Then
 350:                                    If LCase(objSPList.sName) = LCase(strListName) Then
 360:                                        tvSites.SelectedNode = objListNode
 
@@ -1774,18 +1770,18 @@ Errorhandler:
 470:                lblWarning.Text = "Please wait... retrieving sites And lists"
 480:                lblWarning.Visible = True
 
-490:                For Each objSPField In objSites.Values
+490:                For Each objSPSite In objSites.Values
 500:                    ExpandSite = True
 510:                    Application.DoEvents()
 520:                    lngIDCount = lngIDCount + 1
 530:                    On Error GoTo Errorhandler
 
-540:                    lblWarning.Text = "Please wait... retrieving site '" & objSPField.sName & "'"
+540:                    lblWarning.Text = "Please wait... retrieving site '" & objSPSite.sName & "'"
 
 550:                    With objSiteNode
-560:                        objSubSiteNode = .Nodes.Add(objSPField.sURL, objSPField.sName & " (" & LCase(objSPField.sURL) & ")", "site")
+560:                        objSubSiteNode = .Nodes.Add(objSPSite.sURL, objSPSite.sName & " (" & LCase(objSPSite.sURL) & ")", "site")
 
-570:                        objSubSiteNode.Tag = objSPField.sURL
+570:                        objSubSiteNode.Tag = objSPSite.sURL
                         End With
 
 580:                    If Not (objSubSiteNode Is Nothing) Then
@@ -1813,7 +1809,7 @@ Errorhandler:
 720:
         End If
 
-730:    blnAlreadyLoaded = False
+730:    blnLoading = False
 
 740:    If Not (objSites Is Nothing) Then
 750:        objSites.Clear()
@@ -1829,7 +1825,7 @@ Errorhandler:
 
 810:    objLists = Nothing
 
-820:    objSPField = Nothing
+820:    objSPSite = Nothing
 830:    objSPList = Nothing
 
 840:    Exit Function
@@ -1921,7 +1917,7 @@ Errorhandler:
     Private Sub txtURL_SelectedValueChanged(sender As Object, e As EventArgs) Handles txtURL.SelectedValueChanged
 10:     On Error GoTo Errorhandler
 
-        If blnAlreadyLoaded Then Exit Sub
+        If blnLoading Then Exit Sub
 
 20:     If Trim(txtURL.Text) = "" Then Exit Sub
 
@@ -1936,7 +1932,7 @@ Errorhandler:
     ''' <summary>
     ''' Keeps the same 800x500 floor that fMain_Load applies.
     ''' </summary>
-    Private Sub frmMain_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
+    Private Sub fMain_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
 10:     On Error GoTo Errorhandler
 20:     If Me.Width < 800 Then
 30:         Me.Width = 800
@@ -1954,7 +1950,7 @@ Errorhandler:
 90:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "OLAP.frmMain_ResizeEnd")
     End Sub
 
-    Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub fMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Call SaveUISettings()
     End Sub
 
@@ -1968,13 +1964,13 @@ Errorhandler:
     ''' </summary>
     Private Sub UpdateCheckStatus(ByVal intRow As Integer)
 10:
-40:     Dim obj As Object
+40:     Dim varChecked As Object
 50:     Dim blnCalculated As Boolean
         On Error GoTo Errorhandler
 
-60:     obj = fNZ(fps.ActiveSheet.GetText(intRow, 3), VariantType.Boolean, False)
+60:     varChecked = fNZ(fps.ActiveSheet.GetText(intRow, 3), VariantType.Boolean, False)
 
-140:    If obj = False Then
+140:    If varChecked = False Then
 150:        Call SetRowBackGround(False, intRow, blnCalculated)
 
 160:        If intChosendFields > 0 Then

@@ -93,19 +93,19 @@ Public Module mDBCode
     ''' adapter's own SELECT. The brackets let names with spaces, such as "Row Number", be quoted.
     ''' The adapter is disposed here, so the caller must not use it again.
     ''' </summary>
-    Public Function fncUpdateDataInDBTable(ByRef dbTable As DataTable, ByRef da As OleDb.OleDbDataAdapter, Optional ByRef strID As Integer = 0) As Boolean
+    Public Function fncUpdateDataInDBTable(ByRef dbTable As DataTable, ByRef da As OleDb.OleDbDataAdapter, Optional ByRef intNewID As Integer = 0) As Boolean
 10:     On Error GoTo L0
 
 20:     fncUpdateDataInDBTable = True
         ' The builder must be attached before Update, or the adapter has no insert command for the
         ' new rows.
-        Dim dba As OleDb.OleDbCommandBuilder
+        Dim objCommandBuilder As OleDb.OleDbCommandBuilder
 
 30:     If dbTable.Rows.Count = 0 Then Return False
 
-40:     dba = New OleDb.OleDbCommandBuilder(da)
-50:     dba.QuotePrefix = "["
-60:     dba.QuoteSuffix = "]"
+40:     objCommandBuilder = New OleDb.OleDbCommandBuilder(da)
+50:     objCommandBuilder.QuotePrefix = "["
+60:     objCommandBuilder.QuoteSuffix = "]"
 70:     AddHandler da.RowUpdated, AddressOf OnRowUpdated
 
 90:     da.Update(dbTable)
@@ -117,7 +117,7 @@ Public Module mDBCode
 140:    da.Dispose()
 
 150:    If newReportedID <> 0 Then
-160:        strID = newReportedID
+160:        intNewID = newReportedID
 170:    End If
 
 180:    Return fncUpdateDataInDBTable
@@ -146,12 +146,12 @@ L0:
     ''' connection and one row is added per non-null item. All rows are sent in a single Update.
     ''' Null items are skipped without moving the progress bar.
     ''' </summary>
-    Public Function subFillDataToDB(ByRef dicTickets As Dictionary(Of String, cData), objSelectedFields As cSharePointFields, ByRef pb As ProgBarPlus, ByRef lblProgressMain As Windows.Forms.Label, strTableName As String, ByRef blnExportSuccess As Boolean) As Boolean
+    Public Function fncFillDataToDB(ByRef dicItems As Dictionary(Of String, cData), objSelectedFields As cSharePointFields, ByRef pb As ProgBarPlus, ByRef lblProgressMain As Windows.Forms.Label, strTableName As String, ByRef blnExportSuccess As Boolean) As Boolean
 10:     Dim dbTableData As DataTable = Nothing
         Dim iCount As Integer
-        Dim objTickets As cData
+        Dim objItem As cData
 
-70:     Dim _getsRecords As Boolean = True
+70:     Dim blnTableReady As Boolean = True
 
 
 80:     Dim da As OleDb.OleDbDataAdapter = Nothing
@@ -160,30 +160,30 @@ L0:
 
 100:    On Error GoTo L0
 
-110:    _getsRecords = CheckDBTableExistant(objSelectedFields, strTableName)
+110:    blnTableReady = CheckDBTableExistant(objSelectedFields, strTableName)
 
-120:    If _getsRecords = True Then
-130:        If dicTickets.Count > 0 Then
+120:    If blnTableReady = True Then
+130:        If dicItems.Count > 0 Then
 140:            dbTableData = fncReturnDBRecordset("Select * from [" & GetValidDatabaseTableName(strTableName) & "]", da)
 
 150:            If Not dbTableData Is Nothing Then
 
 160:                Windows.Forms.Application.DoEvents()
 170:                pb.Value = 0
-180:                pb.Max = dicTickets.Count
+180:                pb.Max = dicItems.Count
 190:                pb.Min = 0
 200:                pb.Visible = True
 210:                lblProgressMain.Text = "Generating table and database file..."
 
-220:                For Each objTickets In dicTickets.Values
+220:                For Each objItem In dicItems.Values
 230:                    Windows.Forms.Application.DoEvents()
 
 240:                    If blnCancelProcessing = True Then Exit For
 
-250:                    If Not objTickets Is Nothing Then
+250:                    If Not objItem Is Nothing Then
 260:                        With dbTableData
 270:                            dr = dbTableData.Rows.Add()
-280:                            objTickets.ToRS(dr, objSelectedFields)
+280:                            objItem.ToRS(dr, objSelectedFields)
 290:                            iCount += 1
 300:                            pb.Value = iCount
 310:                        End With
@@ -199,11 +199,11 @@ L0:
 380:    End If
 
 390:    dbTableData = Nothing
-400:    objTickets = Nothing
+400:    objItem = Nothing
 
         ' This reports the table check only; whether the rows were written is returned through
         ' blnExportSuccess.
-        Return _getsRecords
+        Return blnTableReady
 ' Any error ends with False and leaves blnExportSuccess as it was; the adapter and the shared
 ' connection are released.
 L0:
@@ -318,7 +318,7 @@ L0:
         Dim strSQL As String
         Dim strSQLFields As String
         Dim intSearchResult As Integer
-        Dim objTicketField As cSharePointField
+        Dim objField As cSharePointField
         Dim strConnString As String
         Dim FunctionResult As Boolean
 20:     strSQL = ""
@@ -329,11 +329,11 @@ L0:
 80:     listNewFields = New List(Of String)
 
 100:    If objSelectedFields.dicList.Count > 0 Then
-110:        For Each objTicketField In objSelectedFields.dicList.Values
-120:            If objTicketField.IsSelected = True Then
-130:                intSearchResult = TableColumns.Columns.IndexOf(GetSQLFriendlyField(objTicketField.Name))
+110:        For Each objField In objSelectedFields.dicList.Values
+120:            If objField.IsSelected = True Then
+130:                intSearchResult = TableColumns.Columns.IndexOf(GetSQLFriendlyField(objField.Name))
 140:                If intSearchResult = -1 Then
-150:                    listNewFields.Add(getSQLFieldUnFormatted(objTicketField, blnAccessFormat))
+150:                    listNewFields.Add(getSQLFieldUnFormatted(objField, blnAccessFormat))
 160:                End If
 170:            End If
 180:        Next
@@ -392,7 +392,7 @@ L0:
     Public Function CreateTable(objSelectedFields As cSharePointFields, strTableName As String) As Boolean
         Dim strDatabaseName As String
         Dim strSQLConn As String
-        Dim objTicketField As cSharePointField
+        Dim objField As cSharePointField
         Dim blnAccessFormat As Boolean
 
         Dim listNewFields As List(Of String)
@@ -433,9 +433,9 @@ L0:
 310:    End If
 
 320:    If objSelectedFields.dicList.Count > 0 Then
-330:        For Each objTicketField In objSelectedFields.dicList.Values
-340:            If objTicketField.IsSelected = True Then
-350:                listNewFields.Add(getSQLFieldUnFormatted(objTicketField, blnAccessFormat))
+330:        For Each objField In objSelectedFields.dicList.Values
+340:            If objField.IsSelected = True Then
+350:                listNewFields.Add(getSQLFieldUnFormatted(objField, blnAccessFormat))
 360:            End If
 370:        Next
 380:    End If
@@ -535,7 +535,7 @@ L0:
 
         Dim strSQLConn As String = ""
         Dim strDatabaseName As String = ""
-        Dim objTicketField As cSharePointField
+        Dim objField As cSharePointField
         Dim strSQLFields As String = ""
         Dim strSQL As String = ""
         Dim strPKConstraintName As String = ""
@@ -619,9 +619,9 @@ L0:
 560:    End If
 
 570:    If objSelectedFields.dicList.Count > 0 Then
-580:        For Each objTicketField In objSelectedFields.dicList.Values
-590:            If objTicketField.IsSelected = True Then
-600:                listNewFields.Add(getSQLFieldUnFormatted(objTicketField, blnAccessFormat))
+580:        For Each objField In objSelectedFields.dicList.Values
+590:            If objField.IsSelected = True Then
+600:                listNewFields.Add(getSQLFieldUnFormatted(objField, blnAccessFormat))
 610:            End If
 620:        Next
 630:    End If
@@ -747,7 +747,7 @@ L0:
 
         ' Four elements, because the bound is the upper index. The "Tables" schema takes the table
         ' name as its third restriction, at index 2.
-        Dim captionCollection(3) As String
+        Dim arrRestrictions(3) As String
         Dim tbl As DataTable
 
 30:     cn = New OleDb.OleDbConnection
@@ -765,8 +765,8 @@ L0:
 90:         On Error GoTo L2
 
 100:        If TableName <> "" Then
-120:            captionCollection(2) = TableName
-130:            tbl = cn.GetSchema("Tables", captionCollection)
+120:            arrRestrictions(2) = TableName
+130:            tbl = cn.GetSchema("Tables", arrRestrictions)
 
 140:            If tbl.Rows.Count = 0 Then
 150:                TableExists = False
@@ -916,13 +916,13 @@ L0:
 10:     On Error Resume Next
 
 20:     Dim strDatabaseName As String = ""
-30:     Dim strConnection As String = ""
+30:     Dim strAccessFilePath As String = ""
 
 40:     If SQLDatabaseInfo.SDO_DB_Choice = enReportTo.ReportToAccess Then
 
 50:         If SQLDatabaseInfo.SDO_MDBFolderPath <> "" Then
-60:             strConnection = fncClearEndSlash(SQLDatabaseInfo.SDO_MDBFolderPath) & "\" & GetDBCorrectFileName(SQLDatabaseInfo.SDO_MDBName, SQLDatabaseInfo.SDO_ACCDB)
-70:             strDatabaseName = "Access database '" & strConnection & "'"
+60:             strAccessFilePath = fncClearEndSlash(SQLDatabaseInfo.SDO_MDBFolderPath) & "\" & GetDBCorrectFileName(SQLDatabaseInfo.SDO_MDBName, SQLDatabaseInfo.SDO_ACCDB)
+70:             strDatabaseName = "Access database '" & strAccessFilePath & "'"
 80:         End If
 
 90:     ElseIf SQLDatabaseInfo.SDO_DB_Choice = enReportTo.ReportToMSSQL Then
@@ -1005,35 +1005,35 @@ L0:
     ''' <summary>
     ''' Types not listed fall back to MEMO so that no value is cut short.
     ''' </summary>
-    Public Function GetFieldDataTypeACCESS(intAccessDataType As DBDataType) As String
+    Public Function GetFieldDataTypeACCESS(intDataType As DBDataType) As String
         On Error Resume Next
 
-10:     Dim DecDataType As String = ""
+10:     Dim strDataType As String = ""
 
-20:     Select Case intAccessDataType
+20:     Select Case intDataType
             Case DBDataType.eDate
-30:             DecDataType = "DATETIME"
+30:             strDataType = "DATETIME"
 40:         Case DBDataType.eLong
-50:             DecDataType = "INTEGER"
+50:             strDataType = "INTEGER"
 60:         Case DBDataType.eText
-70:             DecDataType = "TEXT (255)"
+70:             strDataType = "TEXT (255)"
 80:         Case DBDataType.eMemo
-90:             DecDataType = "MEMO"
+90:             strDataType = "MEMO"
 100:        Case DBDataType.eBoolean
-110:            DecDataType = "YESNO"
+110:            strDataType = "YESNO"
 120:        Case DBDataType.eCurrency
-130:            DecDataType = "CURRENCY"
+130:            strDataType = "CURRENCY"
 140:        Case DBDataType.eDouble
-150:            DecDataType = "DOUBLE"
+150:            strDataType = "DOUBLE"
 160:        Case DBDataType.eUser
-170:            DecDataType = "TEXT (255)"
+170:            strDataType = "TEXT (255)"
 180:        Case DBDataType.eLookup
-190:            DecDataType = "TEXT (255)"
+190:            strDataType = "TEXT (255)"
 200:        Case Else
-210:            DecDataType = "MEMO"
+210:            strDataType = "MEMO"
 220:    End Select
 
-        Return DecDataType
+        Return strDataType
         Err.Clear()
     End Function
 
@@ -1045,11 +1045,11 @@ L0:
         getSQLFieldUnFormatted = "[" & GetSQLFriendlyField(objSelectedField.Name) & "] " & GetFieldDataTypeForDB(mDBCode.GetDBType(objSelectedField.FieldType), blnAccessFormat)
     End Function
 
-    Public Function GetFieldDataTypeForDB(intAccessDataType As DBDataType, blnAccessFormat As Boolean) As String
+    Public Function GetFieldDataTypeForDB(intDataType As DBDataType, blnAccessFormat As Boolean) As String
         If blnAccessFormat = False Then
-            GetFieldDataTypeForDB = GetFieldDataTypeMSSQL(intAccessDataType)
+            GetFieldDataTypeForDB = GetFieldDataTypeMSSQL(intDataType)
         Else
-            GetFieldDataTypeForDB = GetFieldDataTypeACCESS(intAccessDataType)
+            GetFieldDataTypeForDB = GetFieldDataTypeACCESS(intDataType)
         End If
     End Function
 
@@ -1057,36 +1057,36 @@ L0:
     ''' <summary>
     ''' Types not listed fall back to [ntext] so that no value is cut short.
     ''' </summary>
-    Public Function GetFieldDataTypeMSSQL(intAccessDataType As DBDataType) As String
+    Public Function GetFieldDataTypeMSSQL(intDataType As DBDataType) As String
 10:     On Error Resume Next
 
-20:     Dim DecDataType As String = ""
+20:     Dim strDataType As String = ""
 
         'Microsoft SQL data type commands
-30:     Select Case intAccessDataType
+30:     Select Case intDataType
             Case DBDataType.eDate
-40:             DecDataType = "[datetime]"
+40:             strDataType = "[datetime]"
 50:         Case DBDataType.eLong
-60:             DecDataType = "[int]"
+60:             strDataType = "[int]"
 70:         Case DBDataType.eText
-80:             DecDataType = "[nvarchar] (255)"
+80:             strDataType = "[nvarchar] (255)"
 90:         Case DBDataType.eMemo
-100:            DecDataType = "[ntext]"
+100:            strDataType = "[ntext]"
 110:        Case DBDataType.eBoolean
-120:            DecDataType = "[bit]"
+120:            strDataType = "[bit]"
 130:        Case DBDataType.eCurrency
-140:            DecDataType = "[money]"
+140:            strDataType = "[money]"
 150:        Case DBDataType.eDouble
-160:            DecDataType = "[float]"
+160:            strDataType = "[float]"
 170:        Case DBDataType.eUser
-180:            DecDataType = "[nvarchar] (255)"
+180:            strDataType = "[nvarchar] (255)"
 190:        Case DBDataType.eLookup
-200:            DecDataType = "[nvarchar] (255)"
+200:            strDataType = "[nvarchar] (255)"
 210:        Case Else
-220:            DecDataType = "[ntext]"
+220:            strDataType = "[ntext]"
 230:    End Select
 
-        Return DecDataType
+        Return strDataType
 240:    Err.Clear()
     End Function
 
@@ -1094,19 +1094,19 @@ L0:
     ''' Joins definitions with ", ", so ["[A] INTEGER", "[B] MEMO"] gives "[A] INTEGER, [B] MEMO".
     ''' An empty list gives "".
     ''' </summary>
-    Public Function GetSQLFieldsFromList(ByVal varRows As List(Of String)) As String
+    Public Function GetSQLFieldsFromList(ByVal listFields As List(Of String)) As String
 10:     On Error GoTo L0
 20:     GetSQLFieldsFromList = ""
-        Dim strRow As String = ""
+        Dim strField As String = ""
 
-40:     If varRows.Count > 0 Then
+40:     If listFields.Count > 0 Then
 
-50:         For Each strRow In varRows
+50:         For Each strField In listFields
 
 60:             If GetSQLFieldsFromList = "" Then
-70:                 GetSQLFieldsFromList = strRow
+70:                 GetSQLFieldsFromList = strField
 80:             Else
-90:                 GetSQLFieldsFromList = GetSQLFieldsFromList & ", " & strRow
+90:                 GetSQLFieldsFromList = GetSQLFieldsFromList & ", " & strField
 100:            End If
 110:        Next
 120:    End If

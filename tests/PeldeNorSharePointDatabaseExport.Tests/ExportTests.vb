@@ -241,7 +241,7 @@ Public Class ExportTests
                SQLDatabaseInfo = New tDBChoice With {.SDO_DB_Choice = enReportTo.ReportToAccess, .SDO_MDBFolderPath = strFolder, .SDO_MDBName = "Tasks", .SDO_ACCDB = 0}
                Dim dicItems As Dictionary(Of String, cData) = CallPrivate(frm, "fncReturnAllDataFromList", New List(Of String) From {"Title"}, GetAllItemQueryCAML())
                Dim blnWritten As Boolean
-               Assert.True(subFillDataToDB(dicItems, Fields(("Title", Microsoft.SharePoint.Client.FieldType.Text, True)), New AMTWebEditNET.ProgBarPlus, New Label, "Tasks", blnWritten))
+               Assert.True(fncFillDataToDB(dicItems, Fields(("Title", Microsoft.SharePoint.Client.FieldType.Text, True)), New AMTWebEditNET.ProgBarPlus, New Label, "Tasks", blnWritten))
                Assert.True(blnWritten)
            End Sub, FieldsTests.SignIn())
         Assert.Equal({"name", "Old", "Tasks"}, Query(Resolve(strFile), "SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite%' ORDER BY name"))
