@@ -220,7 +220,6 @@ L0:
 
         On Error GoTo L0
 
-        Dim objList As List
         Dim proceed As Boolean = False
         Dim ListID As String
         If ListGUID <> "" Then
@@ -230,8 +229,7 @@ L0:
         End If
 
         If blnAuthenticated Then
-            objList = objCSOM.GetList(ListID, proceed)
-            Return objList
+            Return objCSOM.GetList(ListID, proceed)
         Else
             Return Nothing
         End If

@@ -149,27 +149,27 @@ L0:
 
         On Error GoTo L0
 
-        Dim varArray1 As Object
-        Dim varArray2 As Object
-        Dim varValue1 As Object
+        Dim varRecords As Object
+        Dim varRecordParts As Object
+        Dim varRecord As Object
         Dim objSPField As cSharePointField
 
-        varArray1 = Split(StringToParse, ":")
+        varRecords = Split(StringToParse, ":")
 
-        For Each varValue1 In varArray1
+        For Each varRecord In varRecords
 
-            varArray2 = Split(varValue1, ";")
+            varRecordParts = Split(varRecord, ";")
 
             ' Needs at least three parts. Shorter records are skipped, and any parts after the
             ' third are ignored.
-            If UBound(varArray2) > 1 Then
+            If UBound(varRecordParts) > 1 Then
                 objSPField = New cSharePointField
 
                 With objSPField
-                    .Name = varArray2(0)
-                    .Caption = varArray2(1)
+                    .Name = varRecordParts(0)
+                    .Caption = varRecordParts(1)
                     .IsSelected = True
-                    .FieldType = CInt(varArray2(2))
+                    .FieldType = CInt(varRecordParts(2))
                 End With
 
                 If Not dicList.ContainsKey(objSPField.Name) Then dicList.Add(objSPField.Name, objSPField)

@@ -75,24 +75,24 @@ Public Module mSharePoint
     ''' it has to be called before Err is cleared or reset by another On Error statement.
     ''' </summary>
     Public Function GetErrorType(ByVal err As ErrObject) As CSOMErrorType
-        Dim s As Exception
+        Dim objException As Exception
         GetErrorType = CSOMErrorType.None
         If err.Number <> 0 Then
             GetErrorType = CSOMErrorType.Others
-            s = err.GetException()
+            objException = err.GetException()
             ' Classification keys on the exception's Source, the client runtime assembly name,
             ' rather than on its type, so exceptions raised elsewhere are matched only by their
             ' message text below.
-            If s.Source = "Microsoft.SharePoint.Client.Runtime" Then
-                Dim e As Microsoft.SharePoint.Client.ServerException = Nothing
+            If objException.Source = "Microsoft.SharePoint.Client.Runtime" Then
+                Dim objServerException As Microsoft.SharePoint.Client.ServerException = Nothing
                 ' Only a ServerException carries ServerErrorTypeName; any other exception from the
                 ' client runtime stays Others.
-                e = TryCast(err.GetException(), Microsoft.SharePoint.Client.ServerException)
-                If Not e Is Nothing Then
-                    If e.ServerErrorTypeName <> "" Then
+                objServerException = TryCast(err.GetException(), Microsoft.SharePoint.Client.ServerException)
+                If Not objServerException Is Nothing Then
+                    If objServerException.ServerErrorTypeName <> "" Then
                         ' The type name is compared case-insensitively, and server types not
                         ' listed here leave the result at Others.
-                        Select Case LCase(e.ServerErrorTypeName)
+                        Select Case LCase(objServerException.ServerErrorTypeName)
                             Case LCase("System.UnauthorizedAccessException")
                                 GetErrorType = CSOMErrorType.NotEnoughRights
                             Case LCase("System.ArgumentException")
@@ -101,28 +101,28 @@ Public Module mSharePoint
                     Else
                         ' With no server type name, the message text is all there is to go on, so
                         ' this match depends on the exact wording "forms authentication".
-                        If InStr(s.Message, "forms authentication") > 0 Then
+                        If InStr(objException.Message, "forms authentication") > 0 Then
                             GetErrorType = CSOMErrorType.ServerNoFormsAuthentication
                         Else
                             GetErrorType = CSOMErrorType.Others
                         End If
                     End If
                 End If
-                e = Nothing
+                objServerException = Nothing
             Else
                 ' These matches test message text rather than a status code or exception type, so
                 ' a message with different wording falls through to Others.
-                If InStr(s.Message, "(401)") > 0 Then
+                If InStr(objException.Message, "(401)") > 0 Then
                     GetErrorType = CSOMErrorType.WrongUserNamePassword
                 Else
-                    If InStr(s.Message, "The remote name could not be resolved") > 0 Then
+                    If InStr(objException.Message, "The remote name could not be resolved") > 0 Then
                         GetErrorType = CSOMErrorType.InvalidURL
                     Else
                         GetErrorType = CSOMErrorType.Others
                     End If
                 End If
             End If
-            s = Nothing
+            objException = Nothing
         End If
     End Function
     Public Enum CSOMErrorType
@@ -267,18 +267,18 @@ L0:
     Public Function GetFieldsXML(ByVal viewFields As List(Of String)) As String
         Dim thisField As String
         On Error GoTo L0
-        Dim sbFieldsXML As String = "<ViewFields>"
+        Dim strFieldsXML As String = "<ViewFields>"
         If Not viewFields Is Nothing Then
             thisField = ""
             ' Empty names are skipped. A null list gives "<ViewFields></ViewFields>".
             For Each thisField In viewFields
                 If Not thisField = "" Then
-                    sbFieldsXML += GetSharePointFieldXML(thisField)
+                    strFieldsXML += GetSharePointFieldXML(thisField)
                 End If
             Next
         End If
-        sbFieldsXML += "</ViewFields>"
-        Return sbFieldsXML
+        strFieldsXML += "</ViewFields>"
+        Return strFieldsXML
         Exit Function
 L0:
         subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "Global.GetFieldsXML")
@@ -293,25 +293,25 @@ L0:
     Public Function GetSharePointDateCAML(ByVal dtDate As Date) As String
         '2008-12-23T21:00:00Z
         On Error Resume Next
-        Dim dtString As String = ""
-        dtString = DateTime.Parse(CStr(dtDate)).ToString(SHAREPOINT_DATE_FORMAT)
+        Dim strDate As String = ""
+        strDate = DateTime.Parse(CStr(dtDate)).ToString(SHAREPOINT_DATE_FORMAT)
         If Err.Number <> 0 Then
             Err.Clear()
             On Error Resume Next
-            dtString = DateTime.Parse(CStr(dtDate)).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            strDate = DateTime.Parse(CStr(dtDate)).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
 
             If Err.Number <> 0 Then
                 Err.Clear()
-                dtString = GetSharePointDateFormatFromString(CStr(dtDate))
+                strDate = GetSharePointDateFormatFromString(CStr(dtDate))
 
             End If
         End If
-        Return dtString
+        Return strDate
         Exit Function
 
     End Function
 
-    Public Function GetSharePointDateFormatFromString(ByVal dtDate As String) As String
+    Public Function GetSharePointDateFormatFromString(ByVal strDate As String) As String
         On Error GoTo L1
         Dim strDateFormat As String
         strDateFormat = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
@@ -329,13 +329,13 @@ L0:
         On Error Resume Next
         ' Parsing with the invariant provider means AM/PM designators and separators must be the
         ' invariant ones, even though the pattern comes from the current culture.
-        strDateTime = DateTime.ParseExact(dtDate, strFormat, System.Globalization.DateTimeFormatInfo.InvariantInfo).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
+        strDateTime = DateTime.ParseExact(strDate, strFormat, System.Globalization.DateTimeFormatInfo.InvariantInfo).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
         If Err.Number <> 0 Then
             Err.Clear()
             On Error Resume Next
             ' A date with no time part is retried against the date pattern alone. If that also
             ' fails, the empty initial value is returned.
-            strDateTime = DateTime.ParseExact(dtDate, strDateFormat, System.Globalization.DateTimeFormatInfo.InvariantInfo).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
+            strDateTime = DateTime.ParseExact(strDate, strDateFormat, System.Globalization.DateTimeFormatInfo.InvariantInfo).ToString(SHAREPOINT_DATE_FORMAT, System.Globalization.DateTimeFormatInfo.InvariantInfo)
         End If
         Return strDateTime
         Exit Function
@@ -376,8 +376,8 @@ L0:
         subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "SharePoint.GetListViewURLRelative")
     End Function
     '------------------------------------------------------------------
-    Public Function GetEquivalentSharePointDataType(ByVal strOutlookDataType As String) As Microsoft.SharePoint.Client.FieldType
-        Select Case strOutlookDataType
+    Public Function GetEquivalentSharePointDataType(ByVal strDataTypeName As String) As Microsoft.SharePoint.Client.FieldType
+        Select Case strDataTypeName
 
             Case CONST_YES_NO_TYPE
                 GetEquivalentSharePointDataType = FieldType.Boolean
@@ -798,35 +798,35 @@ L0:
     End Function
 
     Public Function GetLogicalOperationSymbolClosing(ByVal strLogicalOperator As String) As String
-        Dim strLogicalOperatorOpening As String = ""
+        Dim strLogicalOperatorClosing As String = ""
         Select Case strLogicalOperator
             Case "<"
-                strLogicalOperatorOpening = "</Lt>"
+                strLogicalOperatorClosing = "</Lt>"
 
             Case ">"
-                strLogicalOperatorOpening = "</Gt>"
+                strLogicalOperatorClosing = "</Gt>"
 
             Case "="
-                strLogicalOperatorOpening = "</Eq>"
+                strLogicalOperatorClosing = "</Eq>"
 
             Case "<="
-                strLogicalOperatorOpening = "</Leq>"
+                strLogicalOperatorClosing = "</Leq>"
 
             Case ">="
-                strLogicalOperatorOpening = "</Geq>"
+                strLogicalOperatorClosing = "</Geq>"
 
             Case "<>"
-                strLogicalOperatorOpening = "</Neq>"
+                strLogicalOperatorClosing = "</Neq>"
 
             Case CONST_CONTAINS
-                strLogicalOperatorOpening = "</Contains>"
+                strLogicalOperatorClosing = "</Contains>"
             Case "IsNull"
-                strLogicalOperatorOpening = "</IsNull>"
+                strLogicalOperatorClosing = "</IsNull>"
             Case "IsNotNull"
-                strLogicalOperatorOpening = "</IsNotNull>"
+                strLogicalOperatorClosing = "</IsNotNull>"
 
         End Select
-        Return strLogicalOperatorOpening
+        Return strLogicalOperatorClosing
     End Function
 
     Public Function getQueryXMLLogicalOperatorDate(ByVal FieldName As String, ByVal dtOn As Date, Optional ByVal strLogicalOperator As String = "=", Optional ByVal blnIncludeTimeInComparion As Boolean = False) As String
@@ -988,16 +988,13 @@ L0:
 
         Public Function ToText() As String
             On Error GoTo L0
-            Dim strText As String = ""
-
             Dim strDelete As String = ""
             If Delete Then
                 strDelete = "DELETE"
             End If
             ' Always writes three tokens, even empty ones, so FromText(ToText()) restores all
             ' three fields.
-            strText = ServerRelativeUrl & "|" & strDelete & "|" & LocalAttachmentPath
-            Return strText
+            Return ServerRelativeUrl & "|" & strDelete & "|" & LocalAttachmentPath
             Exit Function
 L0:
             subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "SharePointAttachmentInfo.ToText")
