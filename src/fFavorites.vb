@@ -16,23 +16,23 @@ Public Class fFavorites
 l_Process:
 
 20:     Dim l_strFavorites As String
-30:     Dim l_astr
-40:     Dim l_str
-50:     Dim l_astrList
+30:     Dim l_astrLines
+40:     Dim l_strLine
+50:     Dim l_astrFields
 60:     Dim l_lstitm As ListViewItem
 70:     l_strFavorites = ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", "")
-80:     If CStr(l_strFavorites) <> "" Then
+80:     If l_strFavorites <> "" Then
 
-90:         l_astr = Split(l_strFavorites, vbCrLf)
+90:         l_astrLines = Split(l_strFavorites, vbCrLf)
 
 100:        lvLists.Items.Clear()
 
-110:        For Each l_str In l_astr
-120:            If l_str <> "" Then
-130:                l_astrList = Split(CStr(l_str), ";")
-140:                l_lstitm = lvLists.Items.Add(LCase(CStr(l_astrList(1))), "list")
-150:                l_lstitm.SubItems.Add(LCase(CStr(l_astrList(0))))
-160:                l_lstitm.Tag = CStr(l_astrList(2))
+110:        For Each l_strLine In l_astrLines
+120:            If l_strLine <> "" Then
+130:                l_astrFields = Split(CStr(l_strLine), ";")
+140:                l_lstitm = lvLists.Items.Add(LCase(CStr(l_astrFields(1))), "list")
+150:                l_lstitm.SubItems.Add(LCase(CStr(l_astrFields(0))))
+160:                l_lstitm.Tag = CStr(l_astrFields(2))
 170:            End If
 180:        Next
 
@@ -107,17 +107,17 @@ l_ErrorHandler:
 l_Process:
 
         Dim l_lstitm As ListViewItem
-        Dim l_str
-        Dim l_astrList
+        Dim l_strLine
+        Dim l_astrFields
         Dim l_strValue As String = ""
 20:     If lvLists.SelectedItems.Count = 0 Then Exit Sub
 30:     l_lstitm = lvLists.SelectedItems.Item(0)
 
-40:     For Each l_str In Split(ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", ""), vbCrLf)
-50:         If l_str <> "" Then
-60:             l_astrList = Split(CStr(l_str), ";")
-70:             If Not (LCase(CStr(l_astrList(0))) = l_lstitm.SubItems(1).Text And LCase(CStr(l_astrList(1))) = l_lstitm.Text And CStr(l_astrList(2)) = CStr(l_lstitm.Tag)) Then
-80:                 l_strValue = l_strValue & IIf(l_strValue = "", "", vbCrLf) & l_str
+40:     For Each l_strLine In Split(ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\DBES", "Favorites", ""), vbCrLf)
+50:         If l_strLine <> "" Then
+60:             l_astrFields = Split(CStr(l_strLine), ";")
+70:             If Not (LCase(CStr(l_astrFields(0))) = l_lstitm.SubItems(1).Text And LCase(CStr(l_astrFields(1))) = l_lstitm.Text And CStr(l_astrFields(2)) = CStr(l_lstitm.Tag)) Then
+80:                 l_strValue = l_strValue & IIf(l_strValue = "", "", vbCrLf) & l_strLine
                 End If
             End If
         Next

@@ -9,13 +9,13 @@ Public Class frmErrorKBDialog
     ''' <summary>
     ''' The numbered lines let Erl tell subGlobalErrorHandler where the failure happened.
     ''' </summary>
-    Sub HTMLFromString(strBody As String)
+    Sub HTMLFromString(strKBURL As String)
 10:      On Error GoTo ErrorHandler
 20:
 30:
-40:      wwwKB.DocumentText = ShowHTML(strBody)
+40:      wwwKB.DocumentText = ShowHTML(strKBURL)
          ' Mono's WebBrowser has no HTML engine on Linux and shows nothing: the link goes under the message.
-45:      If Environment.OSVersion.Platform = PlatformID.Unix Then txtSuggestion.AppendText(vbCrLf & vbCrLf & "Refer to this KB article for a possible fix:" & vbCrLf & strBody)
+45:      If Environment.OSVersion.Platform = PlatformID.Unix Then txtSuggestion.AppendText(vbCrLf & vbCrLf & "Refer to this KB article for a possible fix:" & vbCrLf & strKBURL)
 50:      On Error Resume Next
 60:      Exit Sub
 

@@ -10,19 +10,19 @@ Public Class login
 
 20:     mSharePoint.Cancelled = False
 
-30:     If cbModes.SelectedIndex = 0 Then
+30:     If cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.Office365 Then
 40:         mSharePoint.UserName = Trim(UsernameTextBox.Text)
 50:         mSharePoint.Password = ""
 60:         mSharePoint.Domain = ""
 70:
-        ElseIf cbModes.SelectedIndex = 1 Then
+        ElseIf cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.DefaultCredentials Then
 
 80:         mSharePoint.UserName = ""
 90:         mSharePoint.Password = ""
 100:        mSharePoint.Domain = ""
 
 110:
-        ElseIf cbModes.SelectedIndex = 2 Then
+        ElseIf cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.Forms Then
 
 120:        mSharePoint.UserName = Trim(UsernameTextBox.Text)
 130:        mSharePoint.Password = Trim(PasswordTextBox.Text)
@@ -122,7 +122,7 @@ ErrorHandler:
 
 30:     lblOptional.Visible = False
 
-50:     If cbModes.SelectedIndex = 0 Then
+50:     If cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.Office365 Then
 60:         UsernameLabel.Visible = True
 70:         UsernameTextBox.Visible = True
 80:         PasswordTextBox.Visible = False
@@ -132,7 +132,7 @@ ErrorHandler:
 120:        lblOptional.Visible = False
 
 130:
-        ElseIf cbModes.SelectedIndex = 1 Then
+        ElseIf cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.DefaultCredentials Then
 
 
 140:        UsernameLabel.Visible = False
@@ -145,7 +145,7 @@ ErrorHandler:
 
 
 210:
-        ElseIf cbModes.SelectedIndex = 2 Then
+        ElseIf cbModes.SelectedIndex = mSharePoint.SPAuthenticationMode.Forms Then
 
 
 220:        UsernameLabel.Visible = True

@@ -5,35 +5,35 @@ Imports System.Globalization
 
 Friend Module mFileHandling
 
-   Public Function getURLwithoutHTTP(strRawADFSurl As String) As String
+   Public Function getURLwithoutHTTP(strRawURL As String) As String
 10:      On Error GoTo L0
-20:      If strRawADFSurl = "" Then Exit Function
-30:      Dim strADFSurl As String = strRawADFSurl
+20:      If strRawURL = "" Then Exit Function
+30:      Dim strURL As String = strRawURL
 
-80:      strADFSurl = Replace(strADFSurl, "http:\\", "")
-90:      strADFSurl = Replace(strADFSurl, "https:\\", "")
+80:      strURL = Replace(strURL, "http:\\", "")
+90:      strURL = Replace(strURL, "https:\\", "")
 
-801:     strADFSurl = Replace(strADFSurl, "http://", "")
-901:     strADFSurl = Replace(strADFSurl, "https://", "")
+801:     strURL = Replace(strURL, "http://", "")
+901:     strURL = Replace(strURL, "https://", "")
 
-220:     getURLwithoutHTTP = fncClearEndSlash(strADFSurl)
+220:     getURLwithoutHTTP = fncClearEndSlash(strURL)
       Exit Function
 L0:
 240:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "getURLwithoutHTTP")
    End Function
-   Public Function fncGetOnlyUserNameFromLoginBox(strLocation) As String
+   Public Function fncGetOnlyUserNameFromLoginBox(strLogin) As String
 10:      On Error Resume Next
 20:      Dim strUserName As String = ""
 30:
       Dim i As Integer
-40:      For i = Len(strLocation) To 1 Step -1
-50:         If Mid$(strLocation, i, 1) = "\" Or Mid$(strLocation, i, 1) = "/" Then
-60:            strUserName = Mid(strLocation, i + 1)
+40:      For i = Len(strLogin) To 1 Step -1
+50:         If Mid$(strLogin, i, 1) = "\" Or Mid$(strLogin, i, 1) = "/" Then
+60:            strUserName = Mid(strLogin, i + 1)
 70:            Exit For
 80:         End If
 90:      Next i
 100:     If strUserName = "" Then
-110:        strUserName = strLocation
+110:        strUserName = strLogin
 120:     End If
 130:     fncGetOnlyUserNameFromLoginBox = strUserName
 140:     Err.Clear()
@@ -72,10 +72,10 @@ L0:
    Public Function GetCuluturedDate(strDateString As String) As Date
 10:      On Error GoTo L1
 20:
-110:     Dim Tmp As DateTime
+110:     Dim dtResult As DateTime
 30:      If strDateString = "" Then Exit Function
 40:      On Error Resume Next
-50:      Tmp = strDateString
+50:      dtResult = strDateString
 60:      If Err.Number <> 0 Then
 70:         Err.Clear()
 80:         On Error GoTo L1
@@ -94,19 +94,19 @@ L0:
             sTimePattern = "h:mm:ss tt"
          End If
 
-160:        Dim strTemp As String = sDatePattern & " " & sTimePattern
+160:        Dim sDateTimePattern As String = sDatePattern & " " & sTimePattern
 170:        On Error Resume Next
-180:        Tmp = DateTime.ParseExact(strDateString, strTemp, System.Globalization.DateTimeFormatInfo.InvariantInfo)
+180:        dtResult = DateTime.ParseExact(strDateString, sDateTimePattern, System.Globalization.DateTimeFormatInfo.InvariantInfo)
 190:        If Err.Number <> 0 Then
 200:           Err.Clear()
-            ' This is the last attempt, date only. If it also fails, Tmp keeps its default of
+            ' This is the last attempt, date only. If it also fails, dtResult keeps its default of
             ' 1/1/0001 00:00, which is also what empty input returns.
             On Error Resume Next
-220:           Tmp = DateTime.ParseExact(strDateString, sDatePattern, System.Globalization.DateTimeFormatInfo.InvariantInfo)
+220:           dtResult = DateTime.ParseExact(strDateString, sDatePattern, System.Globalization.DateTimeFormatInfo.InvariantInfo)
             Err.Clear()
 230:        End If
 240:     End If
-250:     Return Tmp
+250:     Return dtResult
 260:     Exit Function
 L1:
 270:     subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "FileHandling.GetCuluturedDate")
@@ -158,7 +158,7 @@ L0:
 40:      If Right(strList, 1) = ")" Then
 50:         Dim intPOS As Integer = InStrRev(strList, "(")
 60:         If intPOS > 0 Then
-70:            strListName = Left(strList, CInt(intPOS - 1))
+70:            strListName = Left(strList, intPOS - 1)
 80:         End If
 90:      Else
 100:        strListName = strList

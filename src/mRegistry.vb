@@ -40,10 +40,10 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' The stored value is trimmed. A blank or whitespace-only value returns byDefaultVal, so a
+    ''' The stored value is trimmed. A blank or whitespace-only value returns strDefault, so a
     ''' stored empty value cannot be told apart from a missing one.
     ''' </summary>
-    Public Function ReadSettingFromRegistry(ByVal strSection As String, ByVal strFieldName As String, Optional ByVal byDefaultVal As String = "") As String
+    Public Function ReadSettingFromRegistry(ByVal strSection As String, ByVal strFieldName As String, Optional ByVal strDefault As String = "") As String
         '10
         On Error GoTo ErrorHandler
         '20
@@ -62,7 +62,7 @@ ErrorHandler:
         '90
         ReadSettingFromRegistry = Trim(ReadFromRegistry(RegistryHive.CurrentUser, strPath, strFieldName))
         '100
-        If Trim(ReadSettingFromRegistry) = "" Then ReadSettingFromRegistry = byDefaultVal
+        If Trim(ReadSettingFromRegistry) = "" Then ReadSettingFromRegistry = strDefault
         '110
         Exit Function
 ErrorHandler:
@@ -99,9 +99,7 @@ ErrorHandler:
     ''' share one key. For example, "Lists\Tasks" becomes "lists*tasks".
     ''' </summary>
     Public Function EncodeFolderPath(ByVal strPath As String) As String
-        Dim strNewPath As String
-        strNewPath = Replace(strPath, "\", "*")
-        EncodeFolderPath = LCase(strNewPath)
+        EncodeFolderPath = LCase(Replace(strPath, "\", "*"))
     End Function
 
     ''' <summary>

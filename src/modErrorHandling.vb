@@ -4,41 +4,41 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Microsoft.VisualBasic.CallType
 
 ''' <summary>
-''' Holds one shared Outlook instance in oua, which is created once and reused by every later call
+''' Holds one shared Outlook instance in objOutlook, which is created once and reused by every later call
 ''' in this module.
 ''' </summary>
 Module modErrorHandling
     Public strErrorMessage As String
-    Private oua As Object
+    Private objOutlook As Object
 
     ''' <summary>
-    ''' strBody is used as given for both the link target and the link text, with no escaping, so it
+    ''' strKBURL is used as given for both the link target and the link text, with no escaping, so it
     ''' should already be a plain URL. Any error is cleared before returning.
     ''' </summary>
-    Public Function ShowHTML(ByVal strBody As String)
+    Public Function ShowHTML(ByVal strKBURL As String)
         '10
         '20
         On Error Resume Next
         '30
-        Dim str As String = "<html>"
+        Dim strHTML As String = "<html>"
         '40
-        str = str + "<head>"
+        strHTML = strHTML + "<head>"
         '50
-        str = str + "<title>Refer to KB article for more reference</title>"
+        strHTML = strHTML + "<title>Refer to KB article for more reference</title>"
         '60
-        str = str + "</head>"
+        strHTML = strHTML + "</head>"
         '70
-        str = str + "<body>"
+        strHTML = strHTML + "<body>"
         '80
-        str = str + "<font face=""Arial"" size=""2""><b>Refer to this KB article for a possible fix:</b><br>"
+        strHTML = strHTML + "<font face=""Arial"" size=""2""><b>Refer to this KB article for a possible fix:</b><br>"
         '90
-        str = str + "<i><a target=""_blank"" href=""" + strBody + """>" & strBody & "</a></i></font>"
+        strHTML = strHTML + "<i><a target=""_blank"" href=""" + strKBURL + """>" & strKBURL & "</a></i></font>"
         '100
-        str = str + "</body>"
+        strHTML = strHTML + "</body>"
         '110
-        str = str + "</html>"
+        strHTML = strHTML + "</html>"
         '120
-        ShowHTML = str
+        ShowHTML = strHTML
         '130
         Err.Clear()
     End Function
@@ -74,7 +74,7 @@ Module modErrorHandling
         '110
         With frmErrorReport
             '120
-            .lblBuild.Text = "Build " + CStr(fncAppVersion())
+            .lblBuild.Text = "Build " + fncAppVersion()
             '130
             .txtReport.Text = strErrorMessageGlobal
             '140
@@ -103,13 +103,13 @@ ErrorHandler:
         '30
         Call subGetOutlook()
         ' Declared as Object so its members are resolved at run time under Option Strict Off.
-        Dim itmX As Object
+        Dim objMailItem As Object
         '40
-        If Not (oua Is Nothing) Then
+        If Not (objOutlook Is Nothing) Then
             '50
-            itmX = oua.CreateItem(0)
+            objMailItem = objOutlook.CreateItem(0)
             '60
-            With itmX
+            With objMailItem
                 '70
                 .To = "error@vendor.example"
                 '80
@@ -127,28 +127,28 @@ ErrorHandler:
                 '140
             End With
             '150
-            itmX = Nothing
+            objMailItem = Nothing
             '190
         End If
         '200
-        itmX = Nothing
+        objMailItem = Nothing
     End Sub
     Public Function fncAppVersion() As String
         fncAppVersion = Application.ProductVersion
     End Function
     ''' <summary>
-    ''' Returns "" until subGetOutlook has set oua; this function never starts Outlook itself.
+    ''' Returns "" until subGetOutlook has set objOutlook; this function never starts Outlook itself.
     ''' </summary>
     Public Function OutlookVersion() As String
         OutlookVersion = ""
-        If Not (oua Is Nothing) Then
-            OutlookVersion = oua.Version
+        If Not (objOutlook Is Nothing) Then
+            OutlookVersion = objOutlook.Version
         End If
     End Function
     ''' <summary>
     ''' The order matters. It first attaches to a running Outlook, then tries version-specific
     ''' ProgIDs from newest to oldest, then the version-independent ProgID, and finally early
-    ''' binding. Each step runs only while oua is still Nothing, and Resume Next turns a failed
+    ''' binding. Each step runs only while objOutlook is still Nothing, and Resume Next turns a failed
     ''' attempt into a fall-through to the next one. Afterwards it makes sure at least one explorer
     ''' window exists and is active.
     ''' </summary>
@@ -158,43 +158,43 @@ ErrorHandler:
         '20
         strErrorMessage = "Attempting to start MS Outlook 2000 or later"
         '30
-        If oua Is Nothing Then
+        If objOutlook Is Nothing Then
             '40
-            oua = GetObject(, "Outlook.Application")
+            objOutlook = GetObject(, "Outlook.Application")
             '50
-            If oua Is Nothing Then
+            If objOutlook Is Nothing Then
                 '60
-                oua = CreateObject("Outlook.Application.16")
+                objOutlook = CreateObject("Outlook.Application.16")
                 '70
-                If oua Is Nothing Then
+                If objOutlook Is Nothing Then
                     '80
-                    oua = CreateObject("Outlook.Application.15")
+                    objOutlook = CreateObject("Outlook.Application.15")
                     '90
-                    If oua Is Nothing Then
+                    If objOutlook Is Nothing Then
                         '100
-                        oua = CreateObject("Outlook.Application.14")
+                        objOutlook = CreateObject("Outlook.Application.14")
                         '110
-                        If oua Is Nothing Then
+                        If objOutlook Is Nothing Then
                             '120
-                            oua = CreateObject("Outlook.Application.12")
+                            objOutlook = CreateObject("Outlook.Application.12")
                             '130
-                            If oua Is Nothing Then
+                            If objOutlook Is Nothing Then
                                 '140
-                                oua = CreateObject("Outlook.Application.11")
+                                objOutlook = CreateObject("Outlook.Application.11")
                                 '150
-                                If oua Is Nothing Then
+                                If objOutlook Is Nothing Then
                                     '160
-                                    oua = CreateObject("Outlook.Application.10")
+                                    objOutlook = CreateObject("Outlook.Application.10")
                                     '170
-                                    If oua Is Nothing Then
+                                    If objOutlook Is Nothing Then
                                         '180
-                                        oua = CreateObject("Outlook.Application.9")
+                                        objOutlook = CreateObject("Outlook.Application.9")
                                         '190
-                                        If oua Is Nothing Then
+                                        If objOutlook Is Nothing Then
                                             '200
-                                            oua = CreateObject("Outlook.Application")
+                                            objOutlook = CreateObject("Outlook.Application")
                                             '210
-                                            If oua Is Nothing Then
+                                            If objOutlook Is Nothing Then
                                                 '220
                                             End If
                                             '230
@@ -216,26 +216,26 @@ ErrorHandler:
             '310
         End If
         '320
-        If oua Is Nothing Then
+        If objOutlook Is Nothing Then
             '330
             On Error Resume Next
             '340
-            oua = New Outlook.Application
+            objOutlook = New Outlook.Application
             '350
         End If
         '360
-        If Not (oua Is Nothing) Then
+        If Not (objOutlook Is Nothing) Then
 
             '370
-            If oua.ActiveExplorer Is Nothing Then
+            If objOutlook.ActiveExplorer Is Nothing Then
                 '380
-                If oua.Explorers.Count = 0 Then
+                If objOutlook.Explorers.Count = 0 Then
                     '390
-                    oua.Explorers.Add(oua.GetNamespace("MAPI").GetDefaultFolder(6))
+                    objOutlook.Explorers.Add(objOutlook.GetNamespace("MAPI").GetDefaultFolder(6))
                     '400
                 End If
                 '410
-                oua.Explorers.Item(1).Activate()
+                objOutlook.Explorers.Item(1).Activate()
                 '420
             End If
             '430
