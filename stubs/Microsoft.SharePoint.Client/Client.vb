@@ -183,7 +183,7 @@ Namespace Microsoft.SharePoint.Client
         End Sub
 
         ''' <summary>A property value; throws as the real library does when it was never loaded.</summary>
-        Friend Function P(strName As String) As String
+        Friend Function PropertyValue(strName As String) As String
             Dim strValue As String = Nothing
             If dicValues Is Nothing OrElse Not dicValues.TryGetValue(strName, strValue) Then Throw New PropertyOrFieldNotInitializedException()
             Return strValue
@@ -255,25 +255,25 @@ Namespace Microsoft.SharePoint.Client
 
         Public ReadOnly Property Id As Guid
             Get
-                Return New Guid(P("Id"))
+                Return New Guid(PropertyValue("Id"))
             End Get
         End Property
 
         Public ReadOnly Property Title As String
             Get
-                Return P("Title")
+                Return PropertyValue("Title")
             End Get
         End Property
 
         Public ReadOnly Property Url As String
             Get
-                Return P("Url")
+                Return PropertyValue("Url")
             End Get
         End Property
 
         Public ReadOnly Property ServerRelativeUrl As String
             Get
-                Return P("ServerRelativeUrl")
+                Return PropertyValue("ServerRelativeUrl")
             End Get
         End Property
 
@@ -320,7 +320,7 @@ Namespace Microsoft.SharePoint.Client
         Inherits ClientObject
         Public ReadOnly Property Url As String
             Get
-                Return P("Url")
+                Return PropertyValue("Url")
             End Get
         End Property
     End Class
@@ -329,22 +329,22 @@ Namespace Microsoft.SharePoint.Client
         Inherits ClientObject
         Public ReadOnly Property Id As Integer
             Get
-                Return CInt(P("Id"))
+                Return CInt(PropertyValue("Id"))
             End Get
         End Property
         Public ReadOnly Property LoginName As String
             Get
-                Return P("LoginName")
+                Return PropertyValue("LoginName")
             End Get
         End Property
         Public ReadOnly Property Email As String
             Get
-                Return P("Email")
+                Return PropertyValue("Email")
             End Get
         End Property
         Public ReadOnly Property Title As String
             Get
-                Return P("Title")
+                Return PropertyValue("Title")
             End Get
         End Property
     End Class
@@ -371,37 +371,37 @@ Namespace Microsoft.SharePoint.Client
 
         Public ReadOnly Property Id As Guid
             Get
-                Return New Guid(P("Id"))
+                Return New Guid(PropertyValue("Id"))
             End Get
         End Property
 
         Public ReadOnly Property Title As String
             Get
-                Return P("Title")
+                Return PropertyValue("Title")
             End Get
         End Property
 
         Public ReadOnly Property ItemCount As Integer
             Get
-                Return CInt(P("ItemCount"))
+                Return CInt(PropertyValue("ItemCount"))
             End Get
         End Property
 
         Public ReadOnly Property BaseTemplate As Integer
             Get
-                Return CInt(P("BaseTemplate"))
+                Return CInt(PropertyValue("BaseTemplate"))
             End Get
         End Property
 
         Public ReadOnly Property BaseType As BaseType
             Get
-                Return CType([Enum].Parse(GetType(BaseType), P("BaseType")), BaseType)
+                Return CType([Enum].Parse(GetType(BaseType), PropertyValue("BaseType")), BaseType)
             End Get
         End Property
 
         Public ReadOnly Property DefaultViewUrl As String
             Get
-                Return P("DefaultViewUrl")
+                Return PropertyValue("DefaultViewUrl")
             End Get
         End Property
 
@@ -445,22 +445,22 @@ Namespace Microsoft.SharePoint.Client
         Inherits ClientObject
         Public ReadOnly Property Id As Guid
             Get
-                Return New Guid(P("Id"))
+                Return New Guid(PropertyValue("Id"))
             End Get
         End Property
         Public ReadOnly Property Title As String
             Get
-                Return P("Title")
+                Return PropertyValue("Title")
             End Get
         End Property
         Public ReadOnly Property InternalName As String
             Get
-                Return P("InternalName")
+                Return PropertyValue("InternalName")
             End Get
         End Property
         Public Property FieldTypeKind As FieldType
             Get
-                Return CType([Enum].Parse(GetType(FieldType), P("FieldTypeKind"), True), FieldType)
+                Return CType([Enum].Parse(GetType(FieldType), PropertyValue("FieldTypeKind"), True), FieldType)
             End Get
             Set(value As FieldType)
                 Throw NotSupported("Changing Field.FieldTypeKind")
@@ -468,17 +468,17 @@ Namespace Microsoft.SharePoint.Client
         End Property
         Public ReadOnly Property Hidden As Boolean
             Get
-                Return CBool(P("Hidden"))
+                Return CBool(PropertyValue("Hidden"))
             End Get
         End Property
         Public ReadOnly Property ReadOnlyField As Boolean
             Get
-                Return CBool(P("ReadOnlyField"))
+                Return CBool(PropertyValue("ReadOnlyField"))
             End Get
         End Property
         Public ReadOnly Property Sealed As Boolean
             Get
-                Return CBool(P("Sealed"))
+                Return CBool(PropertyValue("Sealed"))
             End Get
         End Property
         Public WriteOnly Property SchemaXml As String
@@ -515,7 +515,7 @@ Namespace Microsoft.SharePoint.Client
             Get
                 If Not HasValue("Index") Then Throw New PropertyOrFieldNotInitializedException()
                 If Not HasValue("Paging") Then Return Nothing
-                Return New ListItemCollectionPosition With {.PagingInfo = P("Paging")}
+                Return New ListItemCollectionPosition With {.PagingInfo = PropertyValue("Paging")}
             End Get
         End Property
     End Class
@@ -535,14 +535,11 @@ Namespace Microsoft.SharePoint.Client
             End Get
         End Property
 
-        Default Public Property Item(fieldName As String) As Object
+        Default Public ReadOnly Property Item(fieldName As String) As Object
             Get
                 If Not FieldValues.ContainsKey(fieldName) Then Throw New PropertyOrFieldNotInitializedException()
                 Return FieldValues(fieldName)
             End Get
-            Set(value As Object)
-                Throw NotSupported("Changing list item values")
-            End Set
         End Property
 
         Public Sub DeleteObject()

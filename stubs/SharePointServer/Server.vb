@@ -218,27 +218,27 @@ Module mSharePointServer
     Private Sub AddItems(xResult As XElement, xList As XElement, xLoad As XElement)
         Dim strViewXml As String = xLoad.Element("ViewXml").Value
         Dim xView As XElement = If(strViewXml.Trim() = "", New XElement("View"), XElement.Parse(strViewXml))
-        Dim xFields As Dictionary(Of String, XElement) = xList.Elements("Field").ToDictionary(Function(f) f.@Name, StringComparer.OrdinalIgnoreCase)
+        Dim dicFields As Dictionary(Of String, XElement) = xList.Elements("Field").ToDictionary(Function(f) f.@Name, StringComparer.OrdinalIgnoreCase)
         Dim xWhere As XElement = xView.Descendants("Where").Elements.FirstOrDefault()
         Dim xOrder As XElement = xView.Descendants("OrderBy").Elements("FieldRef").FirstOrDefault()
         Dim blnDescending As Boolean = xOrder IsNot Nothing AndAlso String.Equals(xOrder.@Ascending, "FALSE", StringComparison.OrdinalIgnoreCase)
         Dim intLastId As Integer = If(blnDescending, Integer.MaxValue, 0)
         If xLoad.@Paging <> "" Then intLastId = CInt(xLoad.@Paging.Substring(xLoad.@Paging.IndexOf("p_ID=") + 5))
-        Dim lstItems As List(Of XElement) = xList.Elements("Item").Where(Function(i) If(blnDescending, CInt(i.@ID) < intLastId, CInt(i.@ID) > intLastId) AndAlso (xWhere Is Nothing OrElse Test(xWhere, i, xFields))).OrderBy(Function(i) CInt(i.@ID)).ToList()
+        Dim lstItems As List(Of XElement) = xList.Elements("Item").Where(Function(i) If(blnDescending, CInt(i.@ID) < intLastId, CInt(i.@ID) > intLastId) AndAlso (xWhere Is Nothing OrElse Test(xWhere, i, dicFields))).OrderBy(Function(i) CInt(i.@ID)).ToList()
         If blnDescending Then lstItems.Reverse()
         Dim strRowLimit As String = xView.Descendants("RowLimit").Select(Function(r) r.Value).FirstOrDefault()
         If strRowLimit <> "" AndAlso lstItems.Count > CInt(strRowLimit) Then
             lstItems = lstItems.Take(CInt(strRowLimit)).ToList()
             xResult.SetAttributeValue("Paging", "Paged=TRUE&p_ID=" & lstItems.Last().@ID)
         End If
-        Dim lstNames As List(Of String) = xView.Descendants("ViewFields").Elements("FieldRef").Select(Function(f) f.@Name).Where(Function(n) xFields.ContainsKey(n)).ToList()
+        Dim lstNames As List(Of String) = xView.Descendants("ViewFields").Elements("FieldRef").Select(Function(f) f.@Name).Where(Function(n) dicFields.ContainsKey(n)).ToList()
         If lstNames.Count = 0 Then
-            lstNames = xFields.Keys.ToList()
-        ElseIf Not lstNames.Contains("ID") AndAlso xFields.ContainsKey("ID") Then
+            lstNames = dicFields.Keys.ToList()
+        ElseIf Not lstNames.Contains("ID") AndAlso dicFields.ContainsKey("ID") Then
             lstNames.Add("ID")
         End If
         For Each xItem In lstItems
-            xResult.Add(New XElement("Item", lstNames.Select(Function(n) ItemValue(xFields(n), xItem.Attribute(xFields(n).@Name)?.Value))))
+            xResult.Add(New XElement("Item", lstNames.Select(Function(n) ItemValue(dicFields(n), xItem.Attribute(dicFields(n).@Name)?.Value))))
         Next
     End Sub
 
@@ -265,10 +265,10 @@ Module mSharePointServer
     ''' A CAML condition: only Gt (the program sends &lt;Gt&gt; on ID), comparing the field's value with the
     ''' Value as integers. An item without a value does not match.
     ''' </summary>
-    Private Function Test(xCondition As XElement, xItem As XElement, xFields As Dictionary(Of String, XElement)) As Boolean
+    Private Function Test(xCondition As XElement, xItem As XElement, dicFields As Dictionary(Of String, XElement)) As Boolean
         If xCondition.Name.LocalName <> "Gt" Then Throw New NotSupportedException("CAML element " & xCondition.Name.LocalName & " is not supported by the SharePoint server stand-in.")
         Dim xField As XElement = Nothing
-        xFields.TryGetValue(xCondition.Element("FieldRef").@Name, xField)
+        dicFields.TryGetValue(xCondition.Element("FieldRef").@Name, xField)
         Dim strValue As String = If(xField Is Nothing, Nothing, xItem.Attribute(xField.@Name)?.Value)
         Return strValue IsNot Nothing AndAlso CInt(strValue) > CInt(xCondition.Element("Value").Value)
     End Function
