@@ -2,8 +2,8 @@ Imports System.Globalization
 Imports Mono.Data.Sqlite
 
 ''' <summary>
-''' J9 export to Access, J10 SQL Server, J11 Azure SQL through the toolbar button and frmSQL, J15
-''' the error report of a failed export, and the rules they rest on: a new table in an existing
+''' Export to Access, SQL Server and Azure SQL through the toolbar button and frmSQL, the error
+''' report of a failed export, and the rules they rest on: a new table in an existing
 ''' file with every item of a list over one page, CreateFields, table and file names. Results are
 ''' read back with SQLite, the engine behind the OleDb stand-in.
 ''' </summary>
@@ -53,7 +53,7 @@ Public Class ExportTests
         Dim intShown As Integer
         Return New Answer("Export to Database", DialogResult.None, Sub(f)
                                                                        Dim frmTarget = CType(f, frmSQL)
-                                                                       Dim objSteps = steps(Math.Min(intShown, steps.Length - 1))
+                                                                       Dim actStep = steps(Math.Min(intShown, steps.Length - 1))
                                                                        intShown += 1
                                                                        AddHandler frmTarget.VisibleChanged, Sub()
                                                                                                                 If Not frmTarget.Visible Then Return
@@ -62,7 +62,7 @@ Public Class ExportTests
                                                                                                             End Sub
                                                                        frmTarget.BeginInvoke(Sub()
                                                                                                  Try
-                                                                                                     objSteps(frmTarget)
+                                                                                                     actStep(frmTarget)
                                                                                                      frmTarget.cmdOK.PerformClick()
                                                                                                  Finally
                                                                                                      If frmTarget.DialogResult = DialogResult.None Then frmTarget.cmdCancel.PerformClick()
@@ -249,7 +249,7 @@ Public Class ExportTests
     End Sub
 
     ''' <summary>
-    ''' J15: an Access export into a folder that can't be written fails in ExecuteCreateSQLs and
+    ''' An Access export into a folder that can't be written fails in ExecuteCreateSQLs and
     ''' shows the error report; View Report toggles its text; closed with Cancel, or with Open
     ''' Email (which leaves a draft), it gives the main window back (Mono disables the windows
     ''' under a modal dialog until the dialog ends).

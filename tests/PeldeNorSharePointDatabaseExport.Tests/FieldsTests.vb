@@ -1,8 +1,7 @@
-Imports System.Drawing
 Imports System.Reflection
 
 ''' <summary>
-''' J6 choose fields, J7 save the configuration, J8 favorites, and the rules they rest on: the
+''' Choosing fields, saving the configuration, favorites, and the rules they rest on: the
 ''' chosen-fields record round trip, a favourite added once.
 ''' </summary>
 Public Class FieldsTests
@@ -20,7 +19,7 @@ Public Class FieldsTests
     Friend Shared Function SignIn() As Answer
         Return New Answer("Connect to", DialogResult.OK, Sub(f)
                                                              Dim frmLogin As login = CType(f, login)
-                                                             frmLogin.cbModes.SelectedIndex = 3
+                                                             frmLogin.cbModes.SelectedIndex = SPAuthenticationMode.NTLM
                                                              frmLogin.UsernameTextBox.Text = "spuser"
                                                              frmLogin.PasswordTextBox.Text = "Passw0rd!"
                                                              frmLogin.cmdOK.PerformClick()
@@ -171,7 +170,7 @@ Public Class FieldsTests
                Pump()
                Assert.Equal(strDepartments, Favorites())
                Assert.False(frm.tlpRight.Visible)
-               ' Each click shows a fresh dialog (a shown one is never answered again: no hang).
+               ' Each click shows a fresh dialog.
                Assert.True(frmLast.IsDisposed)
                frm.cmdFavorites.PerformClick()
                Pump()
@@ -234,11 +233,11 @@ Public Class FieldsTests
     Public Sub FavouriteIsAddedOnceAndNewOnesGoFirst()
         Ui(Sub()
                Dim frm = Fresh()
-               Dim objGuid = GetType(fMain).GetField("strListGUID", BindingFlags.NonPublic Or BindingFlags.Instance)
-               objGuid.SetValue(frm, PROJECTS_GUID)
+               Dim objGuidField = GetType(fMain).GetField("strListGUID", BindingFlags.NonPublic Or BindingFlags.Instance)
+               objGuidField.SetValue(frm, PROJECTS_GUID)
                CallPrivate(frm, "saveListToFavorites", SiteUrl & "/", "Projects", PROJECTS_GUID)
                CallPrivate(frm, "saveListToFavorites", UCase(SiteUrl), "PROJECTS", PROJECTS_GUID)
-               objGuid.SetValue(frm, "{g}")
+               objGuidField.SetValue(frm, "{g}")
                CallPrivate(frm, "saveListToFavorites", SiteUrl & "/team/", "Contacts", "{g}")
                Assert.Equal(LCase(SiteUrl) & "/team/;Contacts;{g}" & vbCrLf & LCase(SiteUrl) & "/;Projects;" & PROJECTS_GUID, Favorites())
            End Sub)

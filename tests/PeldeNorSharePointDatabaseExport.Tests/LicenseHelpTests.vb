@@ -1,7 +1,7 @@
-''' <summary>J13 licence dialog, J14 help menu, J16 KB dialog.</summary>
+''' <summary>The licence dialog, the Help menu and the KB dialog.</summary>
 Public Class LicenseHelpTests
 
-    ''' <summary>The files and URLs handed to the system's opener since intFrom lines, once count have come.</summary>
+    ''' <summary>The files and URLs handed to the system's opener since intFrom lines, once intCount have come.</summary>
     Private Shared Function Opened(ByVal intFrom As Integer, ByVal intCount As Integer) As String()
         Dim strLines() As String = {}
         For intTry = 1 To 50

@@ -1,6 +1,7 @@
 ''' <summary>
-''' J2 connect, J3 list URL, J4 expand a sub-site, J5 a list's fields, J12 login dialog, and the
-''' error paths they rest on (wrong password, Cancel, missing list, paging past 5000 items).
+''' Connecting to a site, opening a list by its URL, expanding a sub-site, a list's fields, the
+''' login dialog, and the error paths they rest on (wrong password, Cancel, missing list, paging
+''' past 5000 items).
 ''' </summary>
 Public Class SharePointTests
 
@@ -111,7 +112,7 @@ Public Class SharePointTests
            End Sub, objLogin)
         Assert.Equal(3, objLogin.Times)
         ' The first dialog of a sign-in has no warning; after the refused password it shows the
-        ' server's refusal (the given ExecuteActionAgain puts errDesc there on a repeat).
+        ' server's refusal (ExecuteActionAgain puts errDesc there on a repeat).
         Assert.DoesNotContain("(401)", objLogin.Seen(1))
         Assert.Contains("(401) Unauthorized", objLogin.Seen(2))
     End Sub

@@ -1,7 +1,7 @@
 Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.Collections.ObjectModel
 
-''' <summary>J1 start, J17 layout kept, and the trial rules the start rests on.</summary>
+''' <summary>The start, the layout kept for the next start, and the trial rules the start rests on.</summary>
 Public Class StartTests
 
     ''' <summary>Starts the program as its application framework does and shows the main window.</summary>
@@ -65,7 +65,7 @@ Public Class StartTests
         Dim objLogin As New Answer("Connect to", DialogResult.Cancel,
                                    Sub(f)
                                        Dim frmLogin As login = f
-                                       frmLogin.cbModes.SelectedIndex = 3
+                                       frmLogin.cbModes.SelectedIndex = SPAuthenticationMode.NTLM
                                        frmLogin.UsernameTextBox.Text = "spuser"
                                        frmLogin.PasswordTextBox.Text = "Passw0rd!"
                                        frmLogin.cmdOK.PerformClick()

@@ -38,7 +38,6 @@ Public Module TestHost
             objUiThread = New Thread(Sub()
                                          objMarshal = New Control()
                                          objMarshal.CreateControl()
-                                         Dim h = objMarshal.Handle
                                          objReady.Set()
                                          Application.Run()
                                      End Sub)
