@@ -732,7 +732,7 @@ L6:
 200:    Dim objListItem As Microsoft.SharePoint.Client.ListItem = Nothing
 210:    Dim intID As Integer = 0
 220:    Dim strCamlQuery As String = ""
-230:    Dim strCTX As String = ""
+230:    Dim strQueryElement As String = ""
 240:    Dim intQueryActionCount As Integer = 0
 
 250:    web = context.Web
@@ -747,15 +747,15 @@ L6:
 320:    context.Load(web.CurrentUser)
 
 330:    strViewFields = GetFieldsXML(ViewFields)
-340:    strCTX = strQueryXML
-350:    If strCTX <> "" Then
-360:        If Left(UCase(strCTX), 7) <> "<QUERY>" Then
-370:            strCTX = "<Query>" & strCTX & "</Query>"
+340:    strQueryElement = strQueryXML
+350:    If strQueryElement <> "" Then
+360:        If Left(UCase(strQueryElement), 7) <> "<QUERY>" Then
+370:            strQueryElement = "<Query>" & strQueryElement & "</Query>"
             End If
         End If
 
 400:    strSource = "<View Scope='Recursive'>"
-410:    strSource = strSource & strCTX & strViewFields
+410:    strSource = strSource & strQueryElement & strViewFields
 430:    strSource = strSource & "<OrderBy><FieldRef Name=""ID"" Ascending=""True"" /></OrderBy>"
 440:    strSource = strSource & "<RowLimit>5000</RowLimit>"
 450:    strSource = strSource & "</View>"
